@@ -10,14 +10,10 @@ runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 assemblies=$(ls tests/*/bin/Debug/*.Tests.dll)
 xvfb-run -a mono "$runner" $assemblies -noshadow -parallel none 2>&1 | tee /tmp/suite-tests.log
 rc=${PIPESTATUS[0]}
-summary=$(grep -E '^=== TEST EXECUTION SUMMARY ===' -A100 /tmp/suite-tests.log | grep -oE 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+' | tail -n +1)
-total=0; failed=0
-while read -r line; do
-  [ -z "$line" ] && continue
-  t=$(sed -E 's/Total: ([0-9]+).*/\1/' <<<"$line"); e=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$line")
-  f=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$line"); s=$(sed -E 's/.*Skipped: ([0-9]+).*/\1/' <<<"$line")
-  total=$((total + t - s)); failed=$((failed + f + e))
-done <<<"$summary"
-[ -z "$summary" ] && failed=$((failed + 1))
+total=0; failed=0; runs=0
+while read -r t e f s; do
+  runs=$((runs + 1)); total=$((total + t - s)); failed=$((failed + e + f))
+done < <(sed -nE 's/.*Total: *([0-9]+), Errors: *([0-9]+), Failed: *([0-9]+), Skipped: *([0-9]+).*/\1 \2 \3 \4/p' /tmp/suite-tests.log)
+[ "$runs" = 0 ] && failed=1
 echo "$((total - failed)) passed, $failed failed"
 [ "$rc" = 0 ] && [ "$failed" = 0 ]
