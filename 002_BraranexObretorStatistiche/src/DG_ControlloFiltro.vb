@@ -98,6 +98,8 @@ Public Class DG_ControlloFiltro
                 Exit For ' quando lo trovo, esco dal ciclo FOR
             End If
         Next
+        ' Mono shows the previous mask's prompt characters as text after a mask change.
+        DG_TextFiltro1.DG_Text.Text = "" : DG_TextFiltro2.DG_Text.Text = ""
         ' dallo via con l'evento sse è mappato
         RaiseEvent DG_Cmb_Filtro_Changed(sender, e)
 

@@ -42,10 +42,10 @@ Public Class DG_PannelloFiltriReport
     ''' aligned and any selector can show any filter.
     ''' </summary>
     Public Sub AddFiltro(ByVal NomeFiltro As String, ByVal TipoFiltro As DG_ControlloFiltro.ValTipoFiltro, _
-                         ByVal Formato As String, ByVal TabellaFrom As String, ByVal OrderBy As String, _
-                         ByVal CampoRicerca As String, ByVal CampoValoreRitorno As String, _
-                         ByVal ChiaveSecondaria As Boolean, ByVal NomeComboDefault As String, _
-                         ByVal GeneraEvento As Boolean, ByVal ChiaveRegistro As String)
+                         ByVal Formato As String, Optional ByVal TabellaFrom As String = "", Optional ByVal OrderBy As String = "", _
+                         Optional ByVal CampoRicerca As String = "", Optional ByVal CampoValoreRitorno As String = "", _
+                         Optional ByVal ChiaveSecondaria As Boolean = False, Optional ByVal NomeComboDefault As String = "", _
+                         Optional ByVal GeneraEvento As Boolean = False, Optional ByVal ChiaveRegistro As String = "")
         'Aggiunge un filtro alla lista 
 
         Dim objStrutturaFiltro As New DG_ControlloFiltro.StrutturaFiltro
@@ -147,8 +147,8 @@ Public Class DG_PannelloFiltriReport
         End If
     End Sub
 
-    Public Sub AddFiltroCombo(ByVal NomeFiltro As String, ByVal values() As String, ByVal NomeComboDefault As String, _
-                              ByVal GeneraEvento As Boolean, ByVal flagEmptyFields As Boolean)
+    Public Sub AddFiltroCombo(ByVal NomeFiltro As String, ByVal values() As String, Optional ByVal NomeComboDefault As String = "", _
+                              Optional ByVal GeneraEvento As Boolean = False, Optional ByVal flagEmptyFields As Boolean = False)
         AddFiltroCombo(NomeFiltro, values, NomeComboDefault, GeneraEvento, flagEmptyFields, False)
     End Sub
 
@@ -204,10 +204,10 @@ Public Class DG_PannelloFiltriReport
     End Sub
 
     Public Sub AddFiltroCombo(ByVal NomeFiltro As String, ByVal TipoFiltro As DG_ControlloFiltro.ValTipoFiltro, _
-                              ByVal Formato As String, ByVal TabellaFrom As String, ByVal OrderBy As String, _
-                              ByVal CampoRicerca As String, ByVal CampoValoreRitorno As String, _
-                              ByVal ChiaveSecondaria As Boolean, ByVal NomeComboDefault As String, _
-                              ByVal GeneraEvento As Boolean, ByVal ChiaveRegistro As String)
+                              ByVal Formato As String, Optional ByVal TabellaFrom As String = "", Optional ByVal OrderBy As String = "", _
+                              Optional ByVal CampoRicerca As String = "", Optional ByVal CampoValoreRitorno As String = "", _
+                              Optional ByVal ChiaveSecondaria As Boolean = False, Optional ByVal NomeComboDefault As String = "", _
+                              Optional ByVal GeneraEvento As Boolean = False, Optional ByVal ChiaveRegistro As String = "")
 
         'Aggiunge un filtro combo alla lista filtri tramite la lettura di tabella di un DB
 
@@ -237,7 +237,7 @@ Public Class DG_PannelloFiltriReport
     ''' Call this only after all Add* calls. The combos are filled from DG_Array_Filtri as it is at
     ''' this moment, and later additions do not show until it is called again.
     ''' </summary>
-    Public Sub DG_ComponiPannelloFiltri(ByVal ArrayFiltriVeloci() As String)
+    Public Sub DG_ComponiPannelloFiltri(ByVal ParamArray ArrayFiltriVeloci() As String)
 
         ComponiComboFiltri(DG_ControlloFiltro1.DG_Cmb_Filtro)
         ComponiComboFiltri(DG_ControlloFiltro2.DG_Cmb_Filtro)

@@ -108,7 +108,7 @@ Public Class frmReportEspletamenti
     End Sub
 
 
-    Protected Overrides Function getFiltro(ByVal ctrlFiltro As BraraNex.Obretor.Common.DG_ControlloFiltro, ByRef Utilizzato As Boolean) As String
+    Protected Overrides Function getFiltro(ByVal ctrlFiltro As DG_ControlloFiltro, ByRef Utilizzato As Boolean) As String
         Dim fltTipoServizioDa As String
         Dim fltTipoServizioA As String
         ' The filter is chosen by the label text shown in the combo, so every Case string must
@@ -256,15 +256,15 @@ Public Class frmReportEspletamenti
     ''' </summary>
     Protected Overrides Sub setReportFiles()
         Select Case _reportIndex
-            Case EnumReportEspletamenti.clientiComm
+            Case Globals.EnumReportEspletamenti.ereCentroCosto
 
                 _reportFileDettaglio = "esp_cli_cdc.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case EnumReportEspletamenti.CliOpPeriodi
+            Case Globals.EnumReportEspletamenti.erePeriodo
                 _reportFileDettaglio = "esp_periodo_periodi.rpt"
 
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case EnumReportEspletamenti.ClientiZone
+            Case Globals.EnumReportEspletamenti.ereZonaProvVoucher
                 _reportFileDettaglio = "esp_zon_prv_dov.rpt"
                 _reportFileRiepilogo = "esp_zon_prv_dov_riep.rpt"
                 ' ClientiZone and AgenziaPromotoreCategoriaOperatore are the only cases that
@@ -274,15 +274,15 @@ Public Class frmReportEspletamenti
                 DG_PannelloFiltri.ReportRiepilogo = True
                 DG_PannelloFiltri.ReportGrafico = True
 
-            Case EnumReportEspletamenti.clientiCommessa
+            Case Globals.EnumReportEspletamenti.ereCommessa
                 _reportFileDettaglio = "esp_cli_commessa.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
 
-            Case EnumReportEspletamenti.OperatoriCategoria
+            Case Globals.EnumReportEspletamenti.ereCategoriaOperatore
                 _reportFileDettaglio = "esp_cat_ope.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
 
-            Case EnumReportEspletamenti.ClientiZone2
+            Case Globals.EnumReportEspletamenti.ereZonaProvVoucherCli
                 _reportFileDettaglio = "esp_zon_prv_dov2.rpt"
                 ' ClientiZone2 has detail and summary files but no chart, so ReportGrafico is not
                 ' enabled for it.
@@ -293,18 +293,18 @@ Public Class frmReportEspletamenti
                 DG_PannelloFiltri.ReportRiepilogo = True
 
 
-            Case EnumReportEspletamenti.OperatoriProgrammi
+            Case Globals.EnumReportEspletamenti.ereProgrammaOperatore
 
                 _reportFileDettaglio = "esp_prg_ope.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
 
 
-            Case EnumReportEspletamenti.FilialiGrafico
+            Case Globals.EnumReportEspletamenti.ereGraficoFiliali
 
                 _reportFileGrafico = "esp_gra_filiali.rpt"
                 DG_PannelloFiltri.ReportGrafico = True
 
-            Case EnumReportEspletamenti.StatisticheCodici
+            Case Globals.EnumReportEspletamenti.erePeriodoCodStatistico
 
                 _reportFileDettaglio = "esp_periodi_stat_dett.rpt"
                 ' StatisticheCodici pairs a detail file with a chart file and has no summary file.
@@ -312,51 +312,51 @@ Public Class frmReportEspletamenti
 
                 DG_PannelloFiltri.ReportDettaglio = True
                 DG_PannelloFiltri.ReportGrafico = True
-            Case EnumReportEspletamenti.ComuneProvinciaClienteVoucher
+            Case Globals.EnumReportEspletamenti.ereZonaProvCliVoucher
                 _reportFileDettaglio = "esp_periodo_z_prov_cli_vo.rpt"
 
                 DG_PannelloFiltri.ReportDettaglio = True
 
-            Case EnumReportEspletamenti.CommessaClientiSeparatore
+            Case Globals.EnumReportEspletamenti.erePeriodoDestClienti
                 _reportFileRiepilogo = "esp_dest_cli_periodi.rpt"
                 DG_PannelloFiltri.ReportRiepilogo = True
 
-            Case EnumReportEspletamenti.Clienti
+            Case Globals.EnumReportEspletamenti.ereZonaProvCli
                 _reportFileRiepilogo = "esp_zon_prv_cli.rpt"
                 DG_PannelloFiltri.ReportRiepilogo = True
 
-            Case EnumReportEspletamenti.AgenziaPromotoreCategoriaOperatore
+            Case Globals.EnumReportEspletamenti.ereAgenziaCatOperatore
                 _reportFileDettaglio = "esp_agz_cat_ope_dett.rpt"
                 _reportFileRiepilogo = "esp_agz_cat_ope.rpt"
                 _reportFileGrafico = "esp_agz_cat_ope_sint.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
                 DG_PannelloFiltri.ReportRiepilogo = True
                 DG_PannelloFiltri.ReportGrafico = True
-            Case EnumReportEspletamenti.OperatoriPeriodi
+            Case Globals.EnumReportEspletamenti.erePeriodoOperatore
                 _reportFileDettaglio = "esp_periodi_operatore.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case EnumReportEspletamenti.CatOperatoreAgenziaPromotore
+            Case Globals.EnumReportEspletamenti.ereCatOperatoreAgenzia
                 _reportFileDettaglio = "esp_cat_ope_agz_dett.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case EnumReportEspletamenti.cod_dest2
+            Case Globals.EnumReportEspletamenti.ereVendutoDest2
                 _reportFileDettaglio = "esp_dest2.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case EnumReportEspletamenti.cod_stat
+            Case Globals.EnumReportEspletamenti.ereVendutoStat1
                 _reportFileDettaglio = "esp_codstat1.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case EnumReportEspletamenti.cod_stat2
+            Case Globals.EnumReportEspletamenti.ereVendutoStat2
                 _reportFileDettaglio = "esp_codstat2.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case EnumReportEspletamenti.cod_stat1cod_stat2
+            Case Globals.EnumReportEspletamenti.ereVendutoSta1Stat2
                 _reportFileDettaglio = "esp_codstat1stat2.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case EnumReportEspletamenti.OpPeriodiNet
+            Case Globals.EnumReportEspletamenti.erePeriodoOpNetwork
                 _reportFileDettaglio = "esp_periodi_op_Net.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case EnumReportEspletamenti.ReportMese
+            Case Globals.EnumReportEspletamenti.erePresenzeMese
                 _reportFileDettaglio = "esp_mese.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case EnumReportEspletamenti.tipobt
+            Case Globals.EnumReportEspletamenti.ereTipoBt
                 _reportFileDettaglio = "esp_tipoBT.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
 

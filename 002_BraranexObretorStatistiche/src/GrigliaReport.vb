@@ -65,7 +65,7 @@ Public Class GrigliaReport
     End Sub
     Public Sub DG_AggiungiColonna(ByVal Nome As String,
                                    ByVal Titolo As String,
-                                   ByVal Tipo As String,
+                                   Optional ByVal Tipo As String = "String",
                                    Optional ByVal SolaLettura As Boolean = False,
                                    Optional ByVal Lunghezza As Int32 = 0,
                                    Optional ByVal PermettiNull As Boolean = False,
@@ -172,7 +172,7 @@ Public Class GrigliaReport
     Public Function LeggiDati(ByRef _mydt As DataTable) As Int32
         Dim db As BraraNex.Obretor.DataAccess.DatabaseManager = New BraraNex.Obretor.DataAccess.DatabaseManager("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" _
                                                                                        & Application.StartupPath & "\" & _tipo & ";Persist Security Info=False",
-                                                                                    BraraNex.Obretor.DataAccess.DBProviderEnum.MicrosoftJetOleDb4_0)
+                                                                                    BraraNex.Obretor.DataAccess.DBProviderEnum.Oledb)
         db.Open()
 
         Try

@@ -15,19 +15,19 @@ Public Class frmPeriodoPrecedente
     End Property
     Private Sub frmPeriodoPrecedente_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Select Case TipoElaborazionePeriodo
-            Case Globals.EnumTipoPeriodo.ProgrammaEsperimentale, Globals.EnumTipoPeriodo.ConsuntivoEsperimentale
+            Case Globals.EnumTipoPeriodo.etpTuttiPRA, Globals.EnumTipoPeriodo.etpPratiche
                 Me.lblElaboraSu.Text = AppSettings.Values.PeriodoPra.ElaboraSu
                 Me.lblPeriodo.Text = AppSettings.Values.PeriodoPra.Periodo
                 Me.lblNumPeriodi.Text = CStr(AppSettings.Values.PeriodoPra.NumeroPeriodi)
                 Me.lblDa.Text = AppSettings.Values.PeriodoPra.DataInizio
 
-            Case Globals.EnumTipoPeriodo.ProgrammaOriginale, Globals.EnumTipoPeriodo.ConsuntivoOriginale
+            Case Globals.EnumTipoPeriodo.etpTuttiESP, Globals.EnumTipoPeriodo.etpEspletamenti
                 Me.lblElaboraSu.Text = AppSettings.Values.PeriodoEsp.ElaboraSu
                 Me.lblPeriodo.Text = AppSettings.Values.PeriodoEsp.Periodo
                 Me.lblNumPeriodi.Text = CStr(AppSettings.Values.PeriodoEsp.NumeroPeriodi)
                 Me.lblDa.Text = AppSettings.Values.PeriodoEsp.DataInizio
 
-            Case Globals.EnumTipoPeriodo.SchedaSingola
+            Case Globals.EnumTipoPeriodo.etpTuttiBiglietti
                 Me.lblElaboraSu.Text = AppSettings.Values.PeriodoBig.ElaboraSu
                 Me.lblPeriodo.Text = AppSettings.Values.PeriodoBig.Periodo
                 Me.lblNumPeriodi.Text = CStr(AppSettings.Values.PeriodoBig.NumeroPeriodi)

@@ -283,7 +283,7 @@ Public Class frmReportBiglietti
         ' binary string comparison, "SI" or "Si" does not match. Any other value, or a missing
         ' key, leaves the box as set on the form. The two tests are joined with And, so both are
         ' always evaluated.
-        If (DG_FunzioniComuni.Leggi("Tasse", "Check", System.Windows.Forms.Application.StartupPath & "/titoli.ini")) = "si" _
+        If (ObretorIniFile.Leggi("Tasse", "Check", System.Windows.Forms.Application.StartupPath & "/titoli.ini")) = "si" _
         And DG_PannelloFiltri.CkbEscTasse.Visible Then
             DG_PannelloFiltri.CkbEscTasse.Checked = True
         End If

@@ -90,11 +90,11 @@ Public Class frmReportVoli
         ' stay. Data servizio has no summary layout, so only the detail option is enabled.
         Select Case _reportIndex
 
-            Case Globals.EnumReportTop.DataServi
+            Case Globals.EnumReportTop.ertOrdinamentoData
                 _reportFileDettaglio = "top_voli_data.rpt"
                 Me.DG_PannelloFiltri.ReportDettaglio = True
 
-            Case Globals.EnumReportTop.Opeserv
+            Case Globals.EnumReportTop.ertOrdinamentoOperatoreServizio
                 _reportFileDettaglio = "top_voli_ope_servizio.rpt"
                 _reportFileRiepilogo = "top_voli_ope_servizio_riep.rpt"
                 Me.DG_PannelloFiltri.ReportDettaglio = True

@@ -39,7 +39,7 @@ Public Class ExpoAccTests
     Public Sub CaricamentoDaReteCreaAccodaERiparte()
         Dim dati As String = FileDati("A" & vbTab & "0" & vbTab & "2" & vbTab & "D" & vbTab & "9",
                                       "Cliente" & vbTab & "Num" & vbTab & "Importo" & vbTab & "Data" & vbTab & "Valore",
-                                      "Rossi" & vbTab & "2.5" & vbTab & "10.456" & vbTab & "01/15/2026" & vbTab & "1.23456",
+                                      "Rossi" & vbTab & "2,5" & vbTab & "10,456" & vbTab & "15/01/2026" & vbTab & "1,23456",
                                       "Bianchi" & vbTab & "x" & vbTab & "3" & vbTab & "nessuna" & vbTab & "7")
         Assert.Equal(0, Esegui("PRA", dati, "s", "cfg.txt"))
         Dim dt As DataTable = Leggi("PRA1.mdb", "SELECT * FROM OBRETOR ORDER BY ID")

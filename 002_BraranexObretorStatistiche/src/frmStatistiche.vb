@@ -1,0 +1,41 @@
+''' <summary>
+''' Main window: one menu for each archive with one entry for each of its reports, and the check
+''' entry that compares with the previous period. An entry opens the archive's report window.
+''' </summary>
+Public Class frmStatistiche
+    Inherits System.Windows.Forms.Form
+
+    Private ReadOnly menuPrincipale As New MenuStrip()
+    Private ReadOnly mnuPeriodoPrecedente As New ToolStripMenuItem("Confronta con periodo precedente") With {.CheckOnClick = True}
+
+    Public Sub New(ByVal owner As String, ByVal userName As String, ByVal flag As Boolean, ByVal databaseName As String)
+        Me.Text = "Statistiche"
+        AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_PRATICHE, GetType(Globals.EnumReportPratiche), Function() New frmReportPratiche())
+        AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_ESPLETAMENTI, GetType(Globals.EnumReportEspletamenti), Function() New frmReportEspletamenti())
+        AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_BIGLIETTI, GetType(Globals.EnumReportBiglietti), Function() New frmReportBiglietti())
+        AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_VOLI, GetType(Globals.EnumReportTop), Function() New frmReportVoli())
+        menuPrincipale.Items.Add(mnuPeriodoPrecedente)
+        Me.MainMenuStrip = menuPrincipale
+        Me.Controls.Add(menuPrincipale)
+    End Sub
+
+    Public Sub New(ByVal species As String, ByVal flag As Boolean)
+        Me.New("", "", flag, "")
+    End Sub
+
+    Private Sub AggiungiArchivio(ByVal titolo As String, ByVal tipoReport As Type, ByVal creaFinestra As Func(Of frmReportBase))
+        Dim menu As New ToolStripMenuItem(titolo)
+        For Each valore As Object In [Enum].GetValues(tipoReport)
+            Dim indice As Integer = CInt(valore)
+            AddHandler menu.DropDownItems.Add(valore.ToString().Substring(3)).Click, Sub() ApriReport(creaFinestra(), indice)
+        Next
+        menuPrincipale.Items.Add(menu)
+    End Sub
+
+    Private Sub ApriReport(ByVal finestra As frmReportBase, ByVal indice As Integer)
+        finestra.SetReportIndex(indice)
+        finestra.SetReportPeriodo(mnuPeriodoPrecedente.Checked)
+        finestra.Show(Me)
+    End Sub
+
+End Class

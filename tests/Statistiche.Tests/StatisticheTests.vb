@@ -1,0 +1,53 @@
+Imports System.IO
+Imports Braranex.Obretor.Statistiche
+
+Public Class StatisticheTests
+
+    <Fact>
+    Public Sub AvvioMostraLaFinestraPrincipaleConIMenu()
+        Dim voci As New List(Of String)
+        Dim timer As New Timer With {.Interval = 300}
+        AddHandler timer.Tick, Sub()
+                                   Dim principale As Form = Application.OpenForms.OfType(Of frmStatistiche)().FirstOrDefault()
+                                   If principale Is Nothing Then Return
+                                   timer.Stop()
+                                   For Each m As ToolStripMenuItem In principale.MainMenuStrip.Items
+                                       voci.Add(m.Text & ":" & m.DropDownItems.Count)
+                                   Next
+                                   principale.Close()
+                               End Sub
+        timer.Start()
+        Using logo As New Statistiche.Form1()
+            logo.Show()
+        End Using
+        Assert.Equal(New String() {"Database Pratiche:21", "Database Espletamenti:22", "Database Biglietti:18", "Database Voli:2", "Confronta con periodo precedente:0"}, voci.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub PraticheCompongonoLaFormulaDaiFiltri()
+        Dim finestra As frmReportBase = ApriReport("Database Pratiche", "ZonaProvCliente")
+        Filtra(finestra, 1, "Data pratica", "011208", "010109")
+        Filtra(finestra, 4, "Cliente", "B", "D")
+        Filtra(finestra, 5, "Cliente", "<>ROSSI", "")
+        Filtra(finestra, 6, "Zona", "Valori vuoti", "")
+        Trova(Of TextBox)(finestra, "txtTitoloReport").Text = "Vendite dell'anno"
+        Dim testo As String = Visualizza(finestra, "btnDettaglio")
+        Dim formula As String = "( {Obretor.Zona} >= '') and ( ({Obretor.Data}<=date(2009,1,1) AND {Obretor.Data}>=date(2008,12,1))) and (  {Obretor.Cliente} >= ""B"" AND {Obretor.Cliente} <= ""D"" or  {Obretor.Cliente} <> ""ROSSI"")"
+        Assert.Contains("Report: " & Cartella, testo)
+        Assert.Contains("pra_zon_prv_cli.rpt", testo)
+        Assert.Contains("titolo = 'Vendite dell''anno'", testo)
+        Assert.Contains("Formula: " & formula, testo)
+        Dim log As String = File.ReadAllText(Path.Combine(My.Application.Info.DirectoryPath, "Statistiche.log"))
+        Assert.Contains("Report: pra_zon_prv_cli.rpt" & Environment.NewLine & "Formula: " & formula, log)
+        finestra.Owner.Close()
+    End Sub
+
+    <Fact>
+    Public Sub PeriodoPrecedenteAggiungeLAnnoPrima()
+        Dim finestra As frmReportBase = ApriReport("Database Pratiche", "ZonaProvCliente", True)
+        Filtra(finestra, 1, "Data pratica", "010308", "")
+        Assert.Contains("Formula: ((({Obretor.Data}>=date(2008,3,1)) OR ({Obretor.Data}>=date(2007,3,1))))", Visualizza(finestra, "btnRiepilogo"))
+        finestra.Owner.Close()
+    End Sub
+
+End Class
