@@ -62,7 +62,7 @@ Public Class frmReportVoli
             Case "Vuoto per pieno"
                 ' Upper-casing lets "yes" or "Yes" match too. Any other text, including an empty
                 ' box, adds no condition, so both VP values are shown.
-                Dim str As String = ctrlFiltro.DG_TextFiltro1.DG_Text.Text.ToUpper
+                Dim str As String = ctrlFiltro.DG_TextFiltro1.DG_Combo.Text.ToUpper
 
                 Select Case str
                     Case "YES"

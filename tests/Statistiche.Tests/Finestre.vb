@@ -38,6 +38,13 @@ Friend Module Finestre
         selettore.DG_TextFiltro2.DG_Text.Text = a
     End Sub
 
+    ''' <summary>Picks a fixed-list filter in selector n and its value in the first list.</summary>
+    Friend Sub FiltraLista(ByVal finestra As Form, ByVal n As Integer, ByVal filtro As String, ByVal valore As String)
+        Dim selettore As DG_ControlloFiltro = Trova(Of DG_ControlloFiltro)(finestra, "DG_ControlloFiltro" & n)
+        selettore.DG_Cmb_Filtro.SelectedItem = filtro
+        Trova(Of ComboBox)(selettore.DG_TextFiltro1, "DG_Combo").SelectedItem = valore
+    End Sub
+
     ''' <summary>Presses an entry of "Visualizza Report..." and returns what the viewer shows.</summary>
     Friend Function Visualizza(ByVal finestra As Form, ByVal bottone As String) As String
         Dim menu As ButtonX = Trova(Of ButtonX)(finestra, "buttonX5")

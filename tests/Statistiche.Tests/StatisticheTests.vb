@@ -50,4 +50,45 @@ Public Class StatisticheTests
         finestra.Owner.Close()
     End Sub
 
+    <Fact>
+    Public Sub EspletamentiConTipoServizio()
+        Dim finestra As frmReportBase = ApriReport("Database Espletamenti", "ZonaProvVoucher")
+        Filtra(finestra, 1, "Data pratica", "150126", "")
+        FiltraLista(finestra, 2, "Tipo servizio", "BIG")
+        Filtra(finestra, 3, "Voucher", "V1", "V1")
+        Dim testo As String = Visualizza(finestra, "btnGrafico")
+        Assert.Contains("esp_zon_prv_dov_graf.rpt", testo)
+        Assert.Contains("Formula: ( {Obretor.voucher} >= ""V1"" AND {Obretor.voucher} <= ""V1"") and (  {Obretor.T} >= ""B"") and ( ({Obretor.Data prat}>=date(2026,1,15)))", testo)
+        finestra.Owner.Close()
+    End Sub
+
+    <Fact>
+    Public Sub BigliettiConTasseEsclusePerTitoliIni()
+        Dim ini As String = Path.Combine(Application.StartupPath, "titoli.ini")
+        File.WriteAllText(ini, "[Tasse]" & vbLf & "Check=si" & vbLf)
+        Try
+            Dim finestra As frmReportBase = ApriReport("Database Biglietti", "VendutoCliente")
+            Assert.True(Trova(Of CheckBox)(finestra, "CkbEscTasse").Checked)
+            FiltraLista(finestra, 6, "Tipo Biglietto", "Nazionali")
+            Dim testo As String = Visualizza(finestra, "btnDettaglio")
+            Assert.Contains("FlagTasse = 1", testo)
+            Assert.Contains("""Naz""", testo)
+            finestra.Owner.Close()
+        Finally
+            File.Delete(ini)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub VoliConVuotoPerPieno()
+        Dim finestra As frmReportBase = ApriReport("Database Voli", "OrdinamentoOperatoreServizio")
+        Filtra(finestra, 1, "Data Partenza", "", "310126")
+        FiltraLista(finestra, 3, "Vuoto per pieno", "YES")
+        Dim testo As String = Visualizza(finestra, "btnRiepilogo")
+        Assert.Contains("top_voli_ope_servizio_riep.rpt", testo)
+        Assert.Contains("date(2026,1,31)", testo)
+        Assert.Contains("{Obretor.VP} = ""Y""", testo)
+        finestra.Owner.Close()
+    End Sub
+
 End Class
