@@ -10,9 +10,20 @@ Public Module JetEngine
     ''' <summary>Declared type of a Jet text column: 255 characters, compared without regard to case.</summary>
     Public Const TEXT_TYPE As String = "VARCHAR(255) COLLATE NOCASE"
 
-    ''' <summary>The file path as this machine writes it: backslashes become slashes.</summary>
+    ''' <summary>
+    ''' The file path as this machine writes it: backslashes become slashes, and the file name is
+    ''' found without regard to case, as on Windows.
+    ''' </summary>
     Public Function FilePath(ByVal mdbPath As String) As String
-        Return mdbPath.Replace("\"c, "/"c)
+        Dim path As String = mdbPath.Replace("\"c, "/"c)
+        Dim folder As String = IO.Path.GetDirectoryName(path)
+        If folder = "" OrElse Not IO.Directory.Exists(folder) Then Return path
+        Dim files() As String = IO.Directory.GetFiles(folder)
+        If Array.IndexOf(files, path) >= 0 Then Return path
+        For Each f As String In files
+            If String.Equals(IO.Path.GetFileName(f), IO.Path.GetFileName(path), StringComparison.OrdinalIgnoreCase) Then Return f
+        Next
+        Return path
     End Function
 
     ''' <summary>Opens an existing .mdb file; a missing file is an error, as in Jet.</summary>
@@ -31,7 +42,7 @@ Public Module JetEngine
     End Function
 
     Private Function Connect(ByVal path As String) As SqliteConnection
-        Dim conn As New SqliteConnection("Data Source=" & path)
+        Dim conn As New SqliteConnection("Data Source=" & path & ";FailIfMissing=True")
         conn.Open()
         Return conn
     End Function
