@@ -1,6 +1,7 @@
 ''' <summary>
-''' Main window: one menu for each archive with one entry for each of its reports, and the check
-''' entry that compares with the previous period. An entry opens the archive's report window.
+''' Main window: one menu for each archive with one entry for each of its reports, the check
+''' entry that compares with the previous period, and the import of network archives. An entry
+''' opens the archive's report window.
 ''' </summary>
 Public Class frmStatistiche
     Inherits System.Windows.Forms.Form
@@ -15,6 +16,7 @@ Public Class frmStatistiche
         AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_BIGLIETTI, GetType(Globals.EnumReportBiglietti), Function() New frmReportBiglietti())
         AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_VOLI, GetType(Globals.EnumReportTop), Function() New frmReportVoli())
         menuPrincipale.Items.Add(mnuPeriodoPrecedente)
+        AddHandler menuPrincipale.Items.Add("Importa archivi...").Click, AddressOf Importa
         Me.MainMenuStrip = menuPrincipale
         Me.Controls.Add(menuPrincipale)
     End Sub
@@ -30,6 +32,18 @@ Public Class frmStatistiche
             AddHandler menu.DropDownItems.Add(valore.ToString().Substring(3)).Click, Sub() ApriReport(creaFinestra(), indice)
         Next
         menuPrincipale.Items.Add(menu)
+    End Sub
+
+    ''' <summary>The zip archives chosen by the user go to the import window.</summary>
+    Private Sub Importa(ByVal sender As Object, ByVal e As EventArgs)
+        Using scelta As New OpenFileDialog With {.Multiselect = True, .Filter = "Archivi zip|*.zip"}
+            If scelta.ShowDialog(Me) <> DialogResult.OK Then Return
+            Dim files As New Collections.Specialized.StringCollection()
+            files.AddRange(scelta.FileNames)
+            Using importazione As New frmImporta With {.FilesToProcess = files}
+                importazione.ShowDialog(Me)
+            End Using
+        End Using
     End Sub
 
     Private Sub ApriReport(ByVal finestra As frmReportBase, ByVal indice As Integer)

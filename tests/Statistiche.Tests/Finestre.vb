@@ -16,8 +16,8 @@ Friend Module Finestre
         Dim principale As New frmStatistiche("", "", False, "")
         principale.Show()
         Dim menu As MenuStrip = principale.MainMenuStrip
-        DirectCast(menu.Items(menu.Items.Count - 1), ToolStripMenuItem).Checked = periodoPrecedente
-        For Each m As ToolStripMenuItem In menu.Items
+        DirectCast(menu.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Confronta con periodo precedente"), ToolStripMenuItem).Checked = periodoPrecedente
+        For Each m As ToolStripDropDownItem In menu.Items
             If m.Text = archivio Then
                 For Each e As ToolStripItem In m.DropDownItems
                     If e.Text = voce Then e.PerformClick()

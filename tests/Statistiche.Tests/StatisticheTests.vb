@@ -11,7 +11,7 @@ Public Class StatisticheTests
                                    Dim principale As Form = Application.OpenForms.OfType(Of frmStatistiche)().FirstOrDefault()
                                    If principale Is Nothing Then Return
                                    timer.Stop()
-                                   For Each m As ToolStripMenuItem In principale.MainMenuStrip.Items
+                                   For Each m As ToolStripDropDownItem In principale.MainMenuStrip.Items
                                        voci.Add(m.Text & ":" & m.DropDownItems.Count)
                                    Next
                                    principale.Close()
@@ -20,7 +20,7 @@ Public Class StatisticheTests
         Using logo As New Statistiche.Form1()
             logo.Show()
         End Using
-        Assert.Equal(New String() {"Database Pratiche:21", "Database Espletamenti:22", "Database Biglietti:18", "Database Voli:2", "Confronta con periodo precedente:0"}, voci.ToArray())
+        Assert.Equal(New String() {"Database Pratiche:21", "Database Espletamenti:22", "Database Biglietti:18", "Database Voli:2", "Confronta con periodo precedente:0", "Importa archivi...:0"}, voci.ToArray())
     End Sub
 
     <Fact>
