@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Main window: one menu for each archive with one entry for each of its reports, the check
-''' entry that compares with the previous period, and the import of network archives. An entry
+''' entry that compares with the previous period, the period of each archive and the import of network archives. An entry
 ''' opens the archive's report window.
 ''' </summary>
 Public Class frmStatistiche
@@ -11,9 +11,13 @@ Public Class frmStatistiche
 
     Public Sub New(ByVal owner As String, ByVal userName As String, ByVal flag As Boolean, ByVal databaseName As String)
         Me.Text = "Statistiche"
+        AppSettings.LoadFromXML()
         AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_PRATICHE, GetType(Globals.EnumReportPratiche), Function() New frmReportPratiche())
+        AggiungiPeriodo(Globals.DB_PRA_NAME, Globals.EnumTipoPeriodo.etpTuttiPRA)
         AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_ESPLETAMENTI, GetType(Globals.EnumReportEspletamenti), Function() New frmReportEspletamenti())
+        AggiungiPeriodo(Globals.DB_ESP_NAME, Globals.EnumTipoPeriodo.etpTuttiESP)
         AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_BIGLIETTI, GetType(Globals.EnumReportBiglietti), Function() New frmReportBiglietti())
+        AggiungiPeriodo(Globals.DB_BIG_NAME, Globals.EnumTipoPeriodo.etpTuttiBiglietti)
         AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_VOLI, GetType(Globals.EnumReportTop), Function() New frmReportVoli())
         menuPrincipale.Items.Add(mnuPeriodoPrecedente)
         AddHandler menuPrincipale.Items.Add("Importa archivi...").Click, AddressOf Importa
@@ -44,6 +48,12 @@ Public Class frmStatistiche
                 importazione.ShowDialog(Me)
             End Using
         End Using
+    End Sub
+
+    ''' <summary>The "Periodo" entry of the archive menu added last opens its period inputs.</summary>
+    Private Sub AggiungiPeriodo(ByVal archivio As String, ByVal tipo As Globals.EnumTipoPeriodo)
+        Dim menu As ToolStripMenuItem = DirectCast(menuPrincipale.Items(menuPrincipale.Items.Count - 1), ToolStripMenuItem)
+        AddHandler menu.DropDownItems.Add("Periodo...").Click, Sub() Call New frmPeriodo(Application.StartupPath & "\" & archivio, tipo).Show(Me)
     End Sub
 
     Private Sub ApriReport(ByVal finestra As frmReportBase, ByVal indice As Integer)

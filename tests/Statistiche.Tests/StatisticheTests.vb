@@ -20,7 +20,7 @@ Public Class StatisticheTests
         Using logo As New Statistiche.Form1()
             logo.Show()
         End Using
-        Assert.Equal(New String() {"Database Pratiche:21", "Database Espletamenti:22", "Database Biglietti:18", "Database Voli:2", "Confronta con periodo precedente:0", "Importa archivi...:0"}, voci.ToArray())
+        Assert.Equal(New String() {"Database Pratiche:22", "Database Espletamenti:23", "Database Biglietti:19", "Database Voli:2", "Confronta con periodo precedente:0", "Importa archivi...:0"}, voci.ToArray())
     End Sub
 
     <Fact>
