@@ -70,6 +70,16 @@ Public Class CriteriaTests
     End Sub
 
     <Fact>
+    Public Sub ListiniPrezziConIlCliente()
+        Tabella("jcoiana", "anakey, ananom, anacit, anaprv", "'C1', 'Viaggi Rossi', 'Roma', 'RM'")
+        Tabella("jtoppat", "topvtkco, topvtkfl, topvtkcl, topvtdli, topvtcva, topvtfat", "'SRVA', 'C', 'C1', 'Listino cliente', 'EUR', 1", "'SRVA', 'G', '', 'Generico', 'EUR', 1")
+        Dim testate As DataTable = ServiziDAO.Servizio_PrezziGetTestataListini("01", "SRV", "A")
+        Dim descrizioni = testate.Rows.Cast(Of DataRow)().Select(Function(r) r("tipo_descr").ToString() & "|" & r("cliente_descr").ToString()).OrderBy(Function(d) d).ToArray()
+        Assert.Equal(New String() {"Cliente|Viaggi Rossi - Roma - RM", "Generico|"}, descrizioni)
+        Assert.Null(ServiziDAO.Servizio_PrezziGetTestataListini("01", "NO", ""))
+    End Sub
+
+    <Fact>
     Public Sub FlagConIloroRipieghi()
         Assert.Equal("WEB", ServiziDAO.GetFlagGestioneWeb("W"))
         Assert.Equal("BOOKING", ServiziDAO.GetFlagGestioneWeb("?"))
