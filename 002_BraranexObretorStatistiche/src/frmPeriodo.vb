@@ -73,15 +73,19 @@ Public Class frmPeriodo
         Me.Close()
     End Sub
 
-    ''' <summary>The start of period k (k = 1 is Da).</summary>
-    Private Shared Function InizioPeriodo(ByVal valori As AppSettings.PeriodoStruct, ByVal k As Integer) As Date
+    ''' <summary>The starts of periods 1..N+1: period k runs from limiti(k - 1) to limiti(k).</summary>
+    Private Shared Function LimitiPeriodi(ByVal valori As AppSettings.PeriodoStruct) As Date()
         Dim da As Date = CDate(valori.DataInizio)
-        Select Case valori.Periodo
-            Case GIORNO : Return da.AddDays(k - 1)
-            Case SETTIMANA : Return da.AddDays(7 * (k - 1))
-            Case ANNO : Return da.AddYears(k - 1)
-            Case Else : Return da.AddMonths(k - 1)
-        End Select
+        Dim limiti(valori.NumeroPeriodi) As Date
+        For k As Integer = 0 To valori.NumeroPeriodi
+            Select Case valori.Periodo
+                Case GIORNO : limiti(k) = da.AddDays(k)
+                Case SETTIMANA : limiti(k) = da.AddDays(7 * k)
+                Case ANNO : limiti(k) = da.AddYears(k)
+                Case Else : limiti(k) = da.AddMonths(k)
+            End Select
+        Next
+        Return limiti
     End Function
 
     ''' <summary>(Re)builds table Periodo of the archive from the period's values.</summary>
@@ -101,13 +105,14 @@ Public Class frmPeriodo
             dbm.ExecNonQuery("CREATE TABLE " & Globals.TBL_PERIODO & " (ID LONG, Periodo LONG)")
             Dim righe As DataTable = Nothing
             dbm.ExecQueryTable("SELECT ID, [" & campoInizio & "]" & If(campoFine = "", "", ", [" & campoFine & "]") & " FROM OBRETOR", righe)
+            Dim limiti() As Date = LimitiPeriodi(valori)
             Dim trans As System.Data.Common.DbTransaction = dbm.CreateTransaction()
             For Each riga As DataRow In righe.Rows
                 If IsDBNull(riga(1)) Then Continue For
                 Dim inizio As Date = CDate(riga(1))
                 Dim fine As Date = If(campoFine = "" OrElse IsDBNull(riga(2)), inizio, CDate(riga(2)))
                 For k As Integer = 1 To valori.NumeroPeriodi
-                    If inizio < InizioPeriodo(valori, k + 1) AndAlso fine >= InizioPeriodo(valori, k) Then
+                    If inizio < limiti(k) AndAlso fine >= limiti(k - 1) Then
                         dbm.ExecNonQuery("INSERT INTO " & Globals.TBL_PERIODO & " (ID, Periodo) VALUES (?, ?)",
                                          New System.Data.Common.DbParameter() {dbm.CreateParameter("ID", riga(0).ToString()), dbm.CreateParameter("Periodo", k.ToString())}, trans)
                     End If
