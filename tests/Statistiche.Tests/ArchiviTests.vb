@@ -10,20 +10,12 @@ Public Class ArchiviTests
     Private ReadOnly archivi As New List(Of String)
 
     Public Sub New()
-        GetType(AccessManager).Assembly.GetType("System.Data.OleDb.OleDbFactory").GetMethod("Registra").Invoke(Nothing, Nothing)
+        RegistraOleDb()
     End Sub
 
-    ''' <summary>Loads a data file with expoacc and places the archive beside the program.</summary>
+    ''' <summary>Makes the archive beside the program, to be deleted after the test.</summary>
     Private Function Archivio(ByVal tipo As String, ByVal ParamArray righe() As String) As String
-        Dim dati As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
-        File.WriteAllLines(dati, righe)
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Cartella, "expoacc.exe") & """ " & tipo & " " & dati)
-        psi.UseShellExecute = False
-        Using p As Process = Process.Start(psi)
-            p.WaitForExit()
-        End Using
-        Dim destinazione As String = Path.Combine(Application.StartupPath, tipo & "1.mdb")
-        File.Copy(Path.Combine(Cartella, tipo & "1.mdb"), destinazione, True)
+        Dim destinazione As String = Finestre.Archivio(tipo, righe)
         archivi.Add(destinazione)
         Return destinazione
     End Function

@@ -7,6 +7,25 @@ Friend Module Finestre
 
     Friend ReadOnly Cartella As String = Path.GetDirectoryName(GetType(Finestre).Assembly.Location)
 
+    ''' <summary>Registers the Jet OLE DB stand-in as the host does.</summary>
+    Friend Sub RegistraOleDb()
+        GetType(AccessManager).Assembly.GetType("System.Data.OleDb.OleDbFactory").GetMethod("Registra").Invoke(Nothing, Nothing)
+    End Sub
+
+    ''' <summary>Loads a data file with expoacc and places the archive beside the program; returns its path.</summary>
+    Friend Function Archivio(ByVal tipo As String, ByVal ParamArray righe() As String) As String
+        Dim dati As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".txt")
+        File.WriteAllLines(dati, righe)
+        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Cartella, "expoacc.exe") & """ " & tipo & " " & dati)
+        psi.UseShellExecute = False
+        Using p As Process = Process.Start(psi)
+            p.WaitForExit()
+        End Using
+        Dim destinazione As String = Path.Combine(Application.StartupPath, tipo & "1.mdb")
+        File.Copy(Path.Combine(Cartella, tipo & "1.mdb"), destinazione, True)
+        Return destinazione
+    End Function
+
     Friend Function Trova(Of T As Control)(ByVal padre As Control, ByVal nome As String) As T
         Return DirectCast(padre.Controls.Find(nome, True)(0), T)
     End Function

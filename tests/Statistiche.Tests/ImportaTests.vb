@@ -68,7 +68,7 @@ Public Class ImportaTests
 
     <Fact>
     Public Sub ImportaAzzeraPoiAggiunge()
-        GetType(AccessManager).Assembly.GetType("System.Data.OleDb.OleDbFactory").GetMethod("Registra").Invoke(Nothing, Nothing)
+        RegistraOleDb()
         Dim lista As ListBox = Importa(True, Zip("Agenzia Uno", "Rossi"))
         Assert.Equal(New String() {"Agenzia Uno    ESPLETAMENTI", "Agenzia Uno    PRATICHE"}, lista.Items.Cast(Of String)().ToArray())
         Assert.Equal(1, Righe("PRA1.mdb"))

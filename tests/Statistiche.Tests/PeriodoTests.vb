@@ -6,17 +6,13 @@ Imports Braranex.Obretor.Statistiche
 Public Class PeriodoTests
     Implements IDisposable
 
-    Private ReadOnly archivio As String = Path.Combine(Application.StartupPath, "PRA1.mdb")
+    Private ReadOnly archivio As String
     Private ReadOnly config As String = Path.Combine(Application.StartupPath, "statistiche.config")
 
     Public Sub New()
-        GetType(AccessManager).Assembly.GetType("System.Data.OleDb.OleDbFactory").GetMethod("Registra").Invoke(Nothing, Nothing)
+        RegistraOleDb()
         File.Delete(config)
-        Dim dati As String = Path.GetTempFileName()
-        File.WriteAllLines(dati, New String() {"A" & vbTab & "D", "Cliente" & vbTab & "Data", "Rossi" & vbTab & "15/01/2026", "Bianchi" & vbTab & "15/02/2026", "Verdi" & vbTab & "15/04/2026"})
-        Dim psi As New ProcessStartInfo("mono", """" & Path.Combine(Cartella, "expoacc.exe") & """ PRA " & dati) With {.UseShellExecute = False}
-        Process.Start(psi).WaitForExit()
-        File.Copy(Path.Combine(Cartella, "PRA1.mdb"), archivio, True)
+        archivio = Finestre.Archivio("PRA", "A" & vbTab & "D", "Cliente" & vbTab & "Data", "Rossi" & vbTab & "15/01/2026", "Bianchi" & vbTab & "15/02/2026", "Verdi" & vbTab & "15/04/2026")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
