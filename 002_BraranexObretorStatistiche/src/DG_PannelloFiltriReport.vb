@@ -325,6 +325,7 @@ Public Class DG_PannelloFiltriReport
     ''' </summary>
     Private Sub DG_ControlloFiltro1_DG_ApriLista(ByRef ObjDestinazione As System.Windows.Forms.MaskedTextBox, ByVal RicercaConPuntino As String, ByVal NomeFiltro As String) Handles DG_ControlloFiltro6.DG_ApriLista, DG_ControlloFiltro5.DG_ApriLista, DG_ControlloFiltro4.DG_ApriLista, DG_ControlloFiltro3.DG_ApriLista, DG_ControlloFiltro2.DG_ApriLista, DG_ControlloFiltro1.DG_ApriLista
         Dim FormRicerca As New Form
+        DG_VariabiliComuni.ValoreDelCampoDiRicerca = ""
         With FormRicerca
             .StartPosition = FormStartPosition.CenterScreen
             .Size = New System.Drawing.Size(800, 600)

@@ -20,6 +20,8 @@ Public Class frmStatistiche
         AggiungiPeriodo(Globals.DB_BIG_NAME, Globals.EnumTipoPeriodo.etpTuttiBiglietti)
         AggiungiArchivio(Globals.TBL_FORM_NAME_DATABASE_VOLI, GetType(Globals.EnumReportTop), Function() New frmReportVoli())
         menuPrincipale.Items.Add(mnuPeriodoPrecedente)
+        ' Mono draws no check mark on a top-level item: the state shows as its background.
+        AddHandler mnuPeriodoPrecedente.CheckedChanged, Sub() mnuPeriodoPrecedente.BackColor = If(mnuPeriodoPrecedente.Checked, SystemColors.ControlDark, Color.Empty)
         AddHandler menuPrincipale.Items.Add("Importa archivi...").Click, AddressOf Importa
         Me.MainMenuStrip = menuPrincipale
         Me.Controls.Add(menuPrincipale)

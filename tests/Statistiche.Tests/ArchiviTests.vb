@@ -26,7 +26,7 @@ Public Class ArchiviTests
         Next
     End Sub
 
-    ''' <summary>Presses the search button of selector n; returns the listed rows and picks the row at riga.</summary>
+    ''' <summary>Presses the search button of selector n; returns the listed rows and picks the row at riga (below 0: closes the list without a choice).</summary>
     Private Function Cerca(ByVal finestra As Form, ByVal n As Integer, ByVal filtro As String, ByVal testo As String, ByVal riga As Integer) As List(Of String)
         Dim righe As New List(Of String)
         Dim selettore As DG_ControlloFiltro = Trova(Of DG_ControlloFiltro)(finestra, "DG_ControlloFiltro" & n)
@@ -43,6 +43,7 @@ Public Class ArchiviTests
                                    For Each r As DataGridViewRow In lista.Rows
                                        righe.Add(String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) CStr(c.Value))))
                                    Next
+                                   If riga < 0 Then lista.FindForm().Close() : Return
                                    GetType(DataGridView).GetMethod("OnCellClick", BindingFlags.NonPublic Or BindingFlags.Instance) _
                                        .Invoke(lista, New Object() {New DataGridViewCellEventArgs(0, riga)})
                                End Sub
@@ -71,6 +72,19 @@ Public Class ArchiviTests
                  "c2" & vbTab & "v2" & vbTab & "x" & vbTab & "y" & vbTab & "A1" & vbTab & "Agenzie")
         Dim finestra As frmReportBase = ApriReport("Database Espletamenti", "ZonaProvVoucher")
         Assert.Equal(New String() {"A1|Agenzie", "B2|Business"}, Cerca(finestra, 4, "Categoria cliente", "", 0).ToArray())
+        finestra.Owner.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ListaChiusaSenzaSceltaLasciaIlTesto()
+        Archivio("ESP", "A" & vbTab & "A" & vbTab & "A" & vbTab & "A" & vbTab & "A" & vbTab & "A",
+                 "Codice Cliente" & vbTab & "Voucher" & vbTab & "Cat VO" & vbTab & "Zona VO" & vbTab & "Agenzia" & vbTab & "Cliente",
+                 "c1" & vbTab & "v1" & vbTab & "x" & vbTab & "y" & vbTab & "AG01" & vbTab & "Rossi")
+        Dim finestra As frmReportBase = ApriReport("Database Espletamenti", "ZonaProvVoucher")
+        Cerca(finestra, 4, "Agenzia", "", 0)
+        Assert.Equal("AG01", Trova(Of DG_ControlloFiltro)(finestra, "DG_ControlloFiltro4").DG_TextFiltro1.DG_Text.Text)
+        Cerca(finestra, 5, "Cliente", "Ros", -1)
+        Assert.Equal("Ros", Trova(Of DG_ControlloFiltro)(finestra, "DG_ControlloFiltro5").DG_TextFiltro1.DG_Text.Text)
         finestra.Owner.Close()
     End Sub
 
