@@ -17,16 +17,17 @@ Public Class BaseDAO
         End If
     End Sub
     ''' <summary>
-    ''' Returns the cached connection for the table if there is one; otherwise builds one from the
-    ''' company's connection string and caches it.
+    ''' Returns the cached connection for the company's table if there is one; otherwise builds one
+    ''' from the company's connection string and caches it under company and table.
     ''' </summary>
     Protected Shared Function GetConnection(ByVal tableName As String, ByVal azienda As String) As DatabaseManager
         Dim dbConn As DatabaseManager = Nothing
-        If Not connTable.ContainsKey(tableName) Then
+        Dim chiave As String = azienda & "\" & tableName
+        If Not connTable.ContainsKey(chiave) Then
             dbConn = New DatabaseManager(Common.GetConnectionString(azienda, tableName), DBProviderEnum.Odbc)
-            InsertConnection(dbConn, tableName)
+            InsertConnection(dbConn, chiave)
         Else
-            dbConn = DirectCast(connTable(tableName), DatabaseManager)
+            dbConn = DirectCast(connTable(chiave), DatabaseManager)
         End If
         Return dbConn
     End Function

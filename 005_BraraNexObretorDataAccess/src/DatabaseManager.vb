@@ -436,10 +436,12 @@ Public Class DatabaseManager
             Return 1
 
         Catch ex As Exception
-            trans.Rollback()
+            ' trans is Nothing when BeginTransaction itself failed; that error is the one thrown.
+            If Not trans Is Nothing Then trans.Rollback()
             ' The message holds only ex.ToString(); the failing query text is not included.
             Throw New DatabaseExecQueryException(ex.ToString)
         Finally
+            If Not command Is Nothing Then command.Dispose()
             If Not trans Is Nothing Then trans.Dispose()
         End Try
 
@@ -830,7 +832,8 @@ Public Class DatabaseManager
     Private _dyamicQueryFieldsList As List(Of DyamicQueryField)
 
     ''' <summary>
-    ''' Numerico values enter the SQL text exactly as given. Every other type is quoted with
+    ''' Numerico values enter the SQL text as the number they hold, written with a decimal point;
+    ''' text that is not a number throws FormatException here. Every other type is quoted with
     ''' single quotes doubled, so O'Neil becomes 'O''Neil'. A Nothing string value throws on
     ''' Replace.
     ''' </summary>
@@ -841,7 +844,7 @@ Public Class DatabaseManager
         field.Tipo = Tipo
         Select Case Tipo
             Case FieldType.Numerico
-                field.Valore = Valore
+                field.Valore = Decimal.Parse(Valore, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture).ToString(Globalization.CultureInfo.InvariantCulture)
             Case Else
                 field.Valore = "'" + Valore.Replace("'", "''") + "'"
         End Select

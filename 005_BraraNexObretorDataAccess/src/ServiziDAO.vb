@@ -372,7 +372,7 @@ Public Class ServiziDAO
 	End Function
 
 	''' <summary>
-	''' Maps a day number to its cadenza column: 1 to 6 set Monday to Saturday. Any other value,
+	''' Maps a day number to its cadenza column: 1 to 7 set Monday to Sunday. Any other value,
 	''' 0 included, leaves the row unchanged. The method only ever sets True, so calling it for
 	''' each day field collects several days on one row.
 	''' </summary>
@@ -390,6 +390,8 @@ Public Class ServiziDAO
 				currentRow("cadenza_ven") = True
 			Case 6
 				currentRow("cadenza_sab") = True
+			Case 7
+				currentRow("cadenza_dom") = True
 		End Select
 	End Sub
 

@@ -8,6 +8,7 @@ Public Class CriteriaTests
     Implements IDisposable
 
     Private ReadOnly radice As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & "/"
+    Private azienda As String = "01"
 
     Public Sub New()
         Directory.CreateDirectory(radice)
@@ -19,7 +20,7 @@ Public Class CriteriaTests
     End Sub
 
     Private Sub Tabella(ByVal nome As String, ByVal colonne As String, ByVal ParamArray righe() As String)
-        Using conn As New OdbcConnection("Driver={Prologue CRITERIA driver 32bit};dbq=" & radice & "\01\" & nome)
+        Using conn As New OdbcConnection("Driver={Prologue CRITERIA driver 32bit};dbq=" & radice & "\" & azienda & "\" & nome)
             conn.Open()
             Call New OdbcCommand("CREATE TABLE " & nome & " (" & colonne & ")", conn).ExecuteNonQuery()
             For Each riga As String In righe
@@ -35,6 +36,11 @@ Public Class CriteriaTests
         Assert.Equal("Viaggi Rossi - Roma - RM", AnagraficheDAO.Anagrafica_GetDescription("01", "O'Brien"))
         Assert.Equal("", AnagraficheDAO.Anagrafica_GetName("01", "nessuno"))
         Assert.Equal("", AnagraficheDAO.Anagrafica_GetDescription("01", "nessuno"))
+        ' each company reads its own table, also after the other company's was opened
+        azienda = "02"
+        Tabella("jcoiana", "anakey, ananom, anacit, anaprv", "'O''Brien', 'Viaggi Bianchi', 'Pisa', 'PI'")
+        Assert.Equal("Viaggi Bianchi", AnagraficheDAO.Anagrafica_GetName("02", "O'Brien"))
+        Assert.Equal("Viaggi Rossi", AnagraficheDAO.Anagrafica_GetName("01", "O'Brien"))
     End Sub
 
     <Fact>
@@ -53,7 +59,7 @@ Public Class CriteriaTests
         Tabella("jtopset", "tosetkey, tosetdes", "'SRV', 'Tour'")
         Tabella("jtopser", "toserkco, toserktp, toserfti, toserdes", "'SRV', 'B', 'S', 'Hotel'", "'SRV', 'A', 'P', 'Volo'")
         Tabella("jtopdis", "todiskco, todiskdt, todisset_1, todisset_2, todisset_3, todisset_4, todisset_5, todisset_6, todisfts, todisfdp, todisfdn",
-                "'SRVA', '2026-02-01', 1, 3, 0, 0, 0, 0, 'F', 'X', 'N'", "'SRVA', '2026-01-01', 6, 0, 0, 0, 0, 0, 'X', 'P', 'X'")
+                "'SRVA', '2026-02-01', 1, 3, 7, 0, 0, 0, 'F', 'X', 'N'", "'SRVA', '2026-01-01', 6, 0, 0, 0, 0, 0, 'X', 'P', 'X'")
         Assert.Equal("Tour", ServiziDAO.Servizio_Read("01", "SRV").Rows(0)("tosetdes"))
         Assert.Null(ServiziDAO.Servizio_Read("01", "NO"))
         Dim sotto As DataTable = ServiziDAO.Servizio_GetSottoServizi("01", "SRV")
@@ -65,7 +71,7 @@ Public Class CriteriaTests
         Assert.Equal(1, disp.Rows(0)("progressivo"))
         Assert.Equal(True, disp.Rows(0)("cadenza_sab"))
         Assert.Equal("Pax", disp.Rows(0)("todisfdp_descr"))
-        Assert.Equal(New Object() {2, True, True, "Free Sale", "Num"}, New Object() {disp.Rows(1)("progressivo"), disp.Rows(1)("cadenza_lun"), disp.Rows(1)("cadenza_mer"), disp.Rows(1)("todisfts_descr"), disp.Rows(1)("todisfdn_descr")})
+        Assert.Equal(New Object() {2, True, True, True, "Free Sale", "Num"}, New Object() {disp.Rows(1)("progressivo"), disp.Rows(1)("cadenza_lun"), disp.Rows(1)("cadenza_mer"), disp.Rows(1)("cadenza_dom"), disp.Rows(1)("todisfts_descr"), disp.Rows(1)("todisfdn_descr")})
         Assert.Null(ServiziDAO.Servizio_GetDisponibilità("01", "NO", ""))
     End Sub
 

@@ -8,7 +8,7 @@ Public Class DatabaseManagerTests
 
     Private Function Apri() As DatabaseManager
         Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".db")
-        Dim db As New DatabaseManager("Data Source=" & file, "Mono.Data.Sqlite")
+        Dim db As New DatabaseManager("Data Source=" & file & ";Default Timeout=1", "Mono.Data.Sqlite")
         db.Open()
         db.ExecNonQuery("CREATE TABLE T (ID INTEGER, NOME TEXT)")
         Return db
@@ -42,6 +42,13 @@ Public Class DatabaseManagerTests
         Dim valore As Object = Nothing
         db.ExecQueryValue("SELECT COUNT(*) || '-' || SUM(ID) FROM T", valore)
         Assert.Equal("2-5", valore)
+        ' a batch that cannot begin, the file being held by another connection, reports that error
+        Dim altra As New DatabaseManager(db.GetDBConnection.ConnectionString, "Mono.Data.Sqlite")
+        altra.Open()
+        Dim blocco As DbTransaction = altra.CreateTransaction()
+        Dim errore = Assert.Throws(Of DatabaseExecQueryException)(Function() db.ExecNonQueries(New String() {"INSERT INTO T VALUES (5, 'e')"}))
+        Assert.Contains("locked", errore.Message)
+        blocco.Rollback()
     End Sub
 
     <Fact>
@@ -55,6 +62,8 @@ Public Class DatabaseManagerTests
         Dim valore As Object = Nothing
         db.ExecQueryValue("SELECT NOME FROM T WHERE ID = 5", valore)
         Assert.Equal("O'Neil", valore)
+        ' a numeric field takes only a number, never other SQL text
+        Assert.Throws(Of FormatException)(Sub() db.AddDynamicQueryField("ID", "ID + 1", DatabaseManager.FieldType.Numerico))
     End Sub
 
     <Fact>
