@@ -41,6 +41,15 @@ public class BraraNexTests
         d.adddistinct("citta");
         Assert.Equal("SELECT  distinct( CITTA )  FROM clienti ", d.QuerySelect);
         Assert.Equal(" SELECT COUNT(*) FROM clienti", d.QueryRowCount);
+        var w = new SqlMaker();
+        w.setmastertable("clienti");
+        w.addwhere("nome", "ros", null, "LIKE");
+        w.addwhere("nato", new DateTime(2026, 1, 2), new DateTime(2026, 1, 3), "BETWEEN");
+        Assert.Equal("SELECT COUNT(*)  FROM clienti  WHERE  (NOME like 'ros%' or NOME like 'ros%')  AND  (NATO between '2026-01-02 00:00:00' and '2026-01-03 00:00:00') ", w.QueryRowCount);
+        var g = new SqlMaker();
+        g.setmastertable("clienti");
+        g.addgroup("citta");
+        Assert.Equal("SELECT COUNT(DISTINCT(clienti.citta ))  FROM clienti ", g.QueryRowCount);
     }
 
     [Fact]
@@ -53,9 +62,11 @@ public class BraraNexTests
         db.ExecSql("SELECT nome FROM prova ORDER BY id");
         Assert.True(db.Reader.Read());
         Assert.Equal("uno", db.Reader.GetString(0));
+        Assert.Equal(1, db.ExecSqlNonQuery("DELETE FROM prova WHERE id = 2"));
+        Assert.Equal(0u, db.ExecSqlScalar("SELECT MAX(id) FROM prova WHERE id > 5"));
         db.SqlText = "SELECT * FROM prova";
         var tabella = new DataTable();
-        Assert.Equal(2, db.Sql2Table(ref tabella));
+        Assert.Equal(1, db.Sql2Table(ref tabella));
         db.Connection.Close();
     }
 
@@ -79,8 +90,9 @@ public class BraraNexTests
     public void FiltraCaratteriStringaEscapeETaglia()
     {
         Assert.Equal("O\\'Brien \\\\x", SqlUtl_c.filtraCaratteriStringa("O'Brien \\x", 20));
-        Assert.Equal("abc", SqlUtl_c.filtraCaratteriStringa("abcdef", 4));
-        Assert.Equal("a", SqlUtl_c.filtraCaratteriStringa("ab'c", 3));
+        Assert.Equal("abcd", SqlUtl_c.filtraCaratteriStringa("abcdef", 4));
+        Assert.Equal("ab\\'", SqlUtl_c.filtraCaratteriStringa("ab'cd", 4));
+        Assert.Equal("ab", SqlUtl_c.filtraCaratteriStringa("ab'c", 3));
     }
 
     [Fact]
@@ -104,6 +116,7 @@ public class BraraNexTests
         var s = new GlobalSetting { Utente = "u", Password = "p" };
         s.SetFromIni(Path.Combine(Cartella, "braranex.ini"));
         Assert.Equal("Database=braranex_test;Data Source=localhost;User Id=u;Password=p", s.ConnectionString);
+        Assert.Equal(1, s.LivelloInfo);
     }
 
     [Fact]

@@ -115,6 +115,10 @@ namespace BraraNex.ObretorFoundations
         public int ExecSqlNonQuery(string SqlString)
         {
             checkConn();
+            if (mReader != null && !mReader.IsClosed)
+            {
+                mReader.Close();
+            }
             mCommand.CommandText = SqlString;
             return Command.ExecuteNonQuery();
         }
@@ -130,7 +134,8 @@ namespace BraraNex.ObretorFoundations
                 mReader.Close();
             }
             mCommand.CommandText = SqlString;
-            return System.Convert.ToUInt32(mCommand.ExecuteScalar());
+            object valore = mCommand.ExecuteScalar();
+            return valore is DBNull ? 0 : System.Convert.ToUInt32(valore);
         }
 
 

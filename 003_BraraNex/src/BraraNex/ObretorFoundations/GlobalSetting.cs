@@ -4,8 +4,8 @@ namespace BraraNex.ObretorFoundations
 {
     public class GlobalSetting
     {
-        private string mUtente = "dbuser";
-        private string mPassword = "<db-password>";
+        private string mUtente = "";
+        private string mPassword = "";
         private string mIpDBMS = "";
         private string mSchema = "";
         private string mAzienda = "";
@@ -114,7 +114,7 @@ namespace BraraNex.ObretorFoundations
                 errMsg = mFileIni + " file not found";
                 return 1;
             }
-            if (m_Ini == null)
+            if (m_Ini == null || iniFile != null)
                 m_Ini = new IniFile_c(mFileIni);
             mIpDBMS = m_Ini.IniReadValue("Abal~environ", "ATIPSRV");
             if (mIpDBMS == null || mIpDBMS.Length <= 0)
@@ -142,6 +142,7 @@ namespace BraraNex.ObretorFoundations
                     errMsg = "file " + mFileIni + " [Abal~environ] ATSQL invalid (must be > 0)";
                     return 5;
                 }
+                mLivelloInfo = liv;
             }
             catch
             {

@@ -201,6 +201,10 @@ namespace BraraNex.ObretorFoundations
             if (err == 5008)
             {
                 err = checkLockRecord(this, ref ObretorDBMS, numLogico, chiave, sqlTable);
+                if (err == 0)
+                {
+                    err = 5008;
+                }
             }
             ObretorDBMS.Connection.Close();
             return err; //0 se tutto ok
@@ -305,7 +309,7 @@ namespace BraraNex.ObretorFoundations
                 }
                 if (result.Length > maxLen)
                 {
-                    return result.Substring(0, maxLen - lenChar);
+                    return result.Substring(0, result.Length - lenChar);
                 }
             }
             return result;

@@ -37,7 +37,7 @@ namespace BraraNex.ObretorFoundations.SqlFundaments
                 }
             }
             if (v is System.DateTime)
-                return ((System.DateTime)v).ToString();
+                return "'" + ((System.DateTime)v).ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "'";
             else
                 return v.ToString();
         }
@@ -71,6 +71,10 @@ namespace BraraNex.ObretorFoundations.SqlFundaments
                 case "LIKE_INSENSITIVE":
                 case "LIKE":
                     cond = " like ";
+                    if (m_value2 == null)
+                    {
+                        m_value2 = m_value1;
+                    }
                     if (m_value1.CompareTo("''") == 0) {
                         m_value1 = m_value2;
                     }

@@ -493,7 +493,7 @@ namespace BraraNex.ObretorFoundations.SqlFundaments
 		{
 			const string testoconta = "SELECT COUNT(DISTINCT(";
 
-			if (m_wherelist.Count == 0 && cisonoinnerjoin() == false)
+			if (m_wherelist.Count == 0 && cisonoinnerjoin() == false && m_grouplist.Count == 0)
 			{
 				return " SELECT COUNT(*) FROM " + m_mastertable;
 			}
@@ -508,6 +508,10 @@ namespace BraraNex.ObretorFoundations.SqlFundaments
 			else
 			{
 				this.creasqlgroup();
+				if (m_sqlgroup.Trim() == "")
+				{
+					return "SELECT COUNT(*) " + this.sqlfrom + this.sqlwhere;
+				}
 				return testoconta + m_sqlgroup + ")) " + this.sqlfrom + this.sqlwhere;
 			}
 		}
