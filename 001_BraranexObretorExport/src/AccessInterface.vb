@@ -6,7 +6,7 @@ Public Class AccessInterface
         dbName = dbpath.Split("\"c)(dbpath.Split("\"c).GetLength(0) - 1)
         ' Keeps the trailing backslash, so the folder is "C:\data\" and a file name can be
         ' appended directly.
-        basePath = dbpath.Replace(dbName, "")
+        basePath = dbpath.Substring(0, dbpath.Length - dbName.Length)
     End Sub
 
 	Public Shared Sub CompactDatabase(ByVal dbFullPath As String)

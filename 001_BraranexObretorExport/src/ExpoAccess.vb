@@ -320,7 +320,7 @@ Public Class ExpoAccess
             asValues = Nothing
 
             'Separiamo tutti gli elementi della riga
-            asValues = modificaStringa.Trim().Split(Chr(9))
+            asValues = modificaStringa.TrimEnd().Split(Chr(9))
 
             rsPluginI.AddNew()
             For i = 0 To asValues.Length - 1
@@ -411,13 +411,13 @@ Public Class ExpoAccess
 
             rsPluginI.Update()
 
-            ' Every 500,000 rows the recordset and database are closed, the file at BasePath
-            ' plus _dbName is compacted into a temporary copy, and both are reopened, so later
+            ' Every 500,000 rows the recordset and database are closed, the export database is
+            ' compacted into a temporary copy, and both are reopened, so later
             ' rows keep being added to the same OBRETOR table.
             If (numRecord Mod 500000) = 0 Then
                 rsPluginI.Close()
                 _dbsbase.Close()
-                Dim dbeI As String = _basePath & _dbName
+                Dim dbeI As String = _dbExportPath
                 ' For example, with BasePath "C:\db\" and _dbName "BIG1.mdb" the temporary
                 ' target is "C:\db\tempBIG1.mdb". It is deleted first so the compaction does
                 ' not find an existing target.

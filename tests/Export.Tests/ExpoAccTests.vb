@@ -63,10 +63,12 @@ Public Class ExpoAccTests
     Public Sub ArchivioDaFileHaLIndiceEdECompattato()
         Dim dati As String = FileDati("A" & vbTab & "A" & vbTab & "A" & vbTab & "A",
                                       "Codice Cliente" & vbTab & "Voucher" & vbTab & "Cat VO" & vbTab & "Zona VO",
-                                      "c1" & vbTab & New String("v"c, 300) & vbTab & "x" & vbTab & "y")
+                                      "c1" & vbTab & New String("v"c, 300) & vbTab & "x" & vbTab & "y",
+                                      vbTab & "v2" & vbTab & "x2" & vbTab & "y2")
         Assert.Equal(0, Esegui("ESP", dati))
         Assert.Equal(255, CStr(Leggi("ESP1.mdb", "SELECT Voucher FROM OBRETOR").Rows(0)(0)).Length)
         Assert.Equal(1, Leggi("ESP1.mdb", "SELECT 1 FROM OBRETOR WHERE [Codice Cliente] = 'C1'").Rows.Count)
+        Assert.Equal(1, Leggi("ESP1.mdb", "SELECT 1 FROM OBRETOR WHERE [Codice Cliente] = ' ' AND Voucher = 'v2'").Rows.Count)
         Assert.Equal("CREATE INDEX [OBRETOR.ind_stat_web] ON [OBRETOR] ([Codice Cliente], [Voucher], [Cat VO], [Zona VO])",
                      Leggi("ESP1.mdb", "SELECT sql FROM sqlite_master WHERE type = 'index'").Rows(0)(0))
         Assert.False(File.Exists(Path.Combine(Cartella, "TMP1.mdb")))
