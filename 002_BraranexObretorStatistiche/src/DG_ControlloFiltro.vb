@@ -50,6 +50,11 @@ Public Class DG_ControlloFiltro
         DG_TextFiltro2.DG_Text.Text = ""
         DG_TextFiltro1.DG_Button.Visible = True
         DG_TextFiltro2.DG_Button.Visible = True
+        ' A previous Combo filter left the drop-downs in place of the text boxes.
+        DG_TextFiltro1.DG_Text.Visible = True
+        DG_TextFiltro2.DG_Text.Visible = True
+        DG_TextFiltro1.DG_Combo.Visible = False
+        DG_TextFiltro2.DG_Combo.Visible = False
         Dim MioString As String
         Dim MioElemento As StrutturaFiltro
         ' ricavo il tipo di ricerca selezionato
@@ -130,7 +135,7 @@ Public Class DG_ControlloFiltro
         Dim objMemoDestinazione As Object
         Dim MioElemento As StrutturaFiltro
         ' ricavo il tipo di ricerca selezionato
-        MioString = DG_Cmb_Filtro.SelectedItem.ToString()
+        MioString = DG_Cmb_Filtro.SelectedItem?.ToString()
         ' The button's parent is the DG_TextFiltro that was clicked, so each of the two fields
         ' receives its own result.
         objMemoDestinazione = sender.Parent.DG_Text
@@ -185,8 +190,8 @@ Public Class DG_ControlloFiltro
     End Sub
 
     Private Sub DG_TextFiltro1_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles DG_TextFiltro1.Leave, DG_TextFiltro2.Leave
-        ' se il controllo è una data, la controllo
-        If Not IsDate(DG_TextFiltro1.DG_Text.Text) Then
+        ' se il controllo è una data, la controllo: the field left, under a date filter's mask
+        If sender.DG_Text.Mask = "00/00/00" AndAlso Not IsDate(sender.DG_Text.Text) Then
 
         Else
             RaiseEvent DG_TextFiltro_Leave(sender, e)

@@ -341,6 +341,7 @@ Public Class DG_PannelloFiltriReport
             .Text = DG_TitoloFormRicerca
             ' This is modal, so the result below is read only after the search form closes.
             .ShowDialog()
+            .Dispose()
         End With
 
         ' An empty result leaves the destination text as it was, so closing the search without

@@ -14,7 +14,7 @@ Partial Public Class DG_TextFiltro
     End Sub
 
     Private Sub DG_Text_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles DG_Text.MouseHover, DG_Combo.MouseHover
-        Dim toolTip As New ToolTip
+        Static toolTip As New ToolTip
         ' The name is read late-bound at run time; any sender other than DG_Text is treated as the
         ' combo.
         If sender.NAME = "DG_Text" Then

@@ -62,7 +62,8 @@ Public Class FormFreezer
         If force Then _freezeCount = 0
         If _freezeCount > 0 Then Exit Sub
 
-        ' Disposing the control also removes it from the form's Controls.
+        ' Disposing the control also removes it from the form's Controls; its image is not disposed with it.
+        _pictureBox.Image.Dispose()
         _pictureBox.Dispose()
         _pictureBox = Nothing
     End Sub

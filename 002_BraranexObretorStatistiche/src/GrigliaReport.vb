@@ -151,7 +151,7 @@ Public Class GrigliaReport
             Me.Rows.Add()
             For Colonna = 0 To _mydt.Columns.Count - 1
                 If Colonna = 0 Then 'è la chiave primaria dove inserisco il codice esadecimale.
-                    If Trim(_mydt.Rows(Riga)(Colonna)) = "" Then
+                    If Trim(_mydt.Rows(Riga)(Colonna).ToString) = "" Then
                         Me(Colonna, Riga).Value = "Valori vuoti"
                     Else
                         Me(Colonna, Riga).Value = _mydt.Rows(Riga)(Colonna).ToString

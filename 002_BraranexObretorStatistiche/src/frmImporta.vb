@@ -134,6 +134,7 @@ Public Class frmImporta
         ' Waiting makes each archive run PRA before ESP, one converter at a time, and blocks the
         ' UI meanwhile.
         p.WaitForExit()
+        p.Dispose()
     End Sub
 
     ''' <summary>
@@ -192,18 +193,16 @@ Public Class frmImporta
                     End If
                 End If
             Next
-            ' The completion and error messages appear only when visibile is False; the button
-            ' passes True.
+            ' The completion message appears only when visibile is False; the button passes True.
+            ' An error is always shown.
             If Not visibile Then
                 MessageBox.Show("Esportazione terminata!", My.Application.Info.ProductName, _
                                MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 
         Catch ex As Exception
-            If Not visibile Then
-                MessageBox.Show(ex.ToString, My.Application.Info.ProductName & " - Importa", _
-                           MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            End If
+            MessageBox.Show(ex.ToString, My.Application.Info.ProductName & " - Importa", _
+                       MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Finally
             Me.Cursor = Windows.Forms.Cursors.Default
         End Try

@@ -27,9 +27,9 @@ Public Class frmPeriodo
         Me.Text = "Periodo"
         Me.FormBorderStyle = FormBorderStyle.FixedDialog
         Select Case tipo
-            Case Globals.EnumTipoPeriodo.etpTuttiPRA
+            Case Globals.EnumTipoPeriodo.etpTuttiPRA, Globals.EnumTipoPeriodo.etpPratiche
                 cmbElaboraSu.Items.AddRange(New String() {Globals.PRENOTAZIONE_PRA, Globals.INIZIO_PRA, Globals.INIZIO_FINE_PRA})
-            Case Globals.EnumTipoPeriodo.etpTuttiESP
+            Case Globals.EnumTipoPeriodo.etpTuttiESP, Globals.EnumTipoPeriodo.etpEspletamenti
                 cmbElaboraSu.Items.AddRange(New String() {Globals.PRENOTAZIONE_ESP, Globals.INIZIO_ESP, Globals.INIZIO_FINE_ESP})
             Case Else
                 cmbElaboraSu.Items.AddRange(New String() {Globals.EMISSIONE, Globals.INIZIO})
@@ -65,8 +65,8 @@ Public Class frmPeriodo
                                                           .NumeroPeriodi = CInt(numPeriodi.Value), .DataInizio = dtpDa.Value.ToShortDateString()}
         CreaTabellaPeriodo(_archivio, valori)
         Select Case _tipo
-            Case Globals.EnumTipoPeriodo.etpTuttiPRA : AppSettings.Values.PeriodoPra = valori
-            Case Globals.EnumTipoPeriodo.etpTuttiESP : AppSettings.Values.PeriodoEsp = valori
+            Case Globals.EnumTipoPeriodo.etpTuttiPRA, Globals.EnumTipoPeriodo.etpPratiche : AppSettings.Values.PeriodoPra = valori
+            Case Globals.EnumTipoPeriodo.etpTuttiESP, Globals.EnumTipoPeriodo.etpEspletamenti : AppSettings.Values.PeriodoEsp = valori
             Case Else : AppSettings.Values.PeriodoBig = valori
         End Select
         AppSettings.SaveXML()

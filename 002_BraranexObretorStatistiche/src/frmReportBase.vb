@@ -525,6 +525,7 @@ Public Class frmReportBase
         ' 1 means taxes excluded, as the log below records.
         If DG_PannelloFiltri.CkbEscTasse.Checked = True Then FiltroAggiuntivo = 1
         RecFormula = creaFiltroReport()
+        If Not _rptDocument Is Nothing Then _rptDocument.Dispose()
         _rptDocument = New ReportDocument()
 
         _rptDocument.Load(My.Application.Info.DirectoryPath & "\" & reportFile)
@@ -624,7 +625,14 @@ Public Class frmReportBase
                 End If
             End If
         End If
-        _rptDocument.RecordSelectionFormula = RecFormula
+        ' Without the period table the user filter is joined to the formula stored in the file.
+        If RecFormula <> "" AndAlso Not ExistPeriodoTable Then
+            If _rptDocument.RecordSelectionFormula = "" Then
+                _rptDocument.RecordSelectionFormula = RecFormula
+            Else
+                _rptDocument.RecordSelectionFormula = "(" & RecFormula & ") and (" & _rptDocument.RecordSelectionFormula & ")"
+            End If
+        End If
         ' The title becomes a Crystal string literal in single quotes, so single quotes in it are
         ' doubled.
         _rptDocument.DataDefinition.FormulaFields("titolo").Text = "'" & DG_PannelloFiltri.txtTitoloReport.Text.Trim.Replace("'", "''") & "'"

@@ -41,6 +41,8 @@ ByVal lpString As String, ByVal lpFileName As String) As Int32
     Public Shared Sub Scrivi(ByVal Sez As String, ByVal Key As String, ByVal Valore As String, ByVal File As String)
         Dim r As Long
         r = WritePrivateProfileString(Sez, Key, Valore, File)
+        ' 0 means the file could not be written, e.g. a read-only file or a missing folder.
+        If r = 0 Then Throw New IO.IOException("Impossibile scrivere [" & Sez & "] " & Key & " in " & File)
     End Sub
 #End Region
 

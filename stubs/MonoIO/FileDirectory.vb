@@ -56,6 +56,10 @@ Namespace Global.System.Diagnostics
         Public Sub WaitForExit()
             _processo.WaitForExit()
         End Sub
+
+        Public Sub Dispose()
+            _processo.Dispose()
+        End Sub
     End Class
 
 End Namespace

@@ -69,9 +69,10 @@ Public Class ArchiviTests
         Archivio("ESP", "A" & vbTab & "A" & vbTab & "A" & vbTab & "A" & vbTab & "A" & vbTab & "A",
                  "Codice Cliente" & vbTab & "Voucher" & vbTab & "Cat VO" & vbTab & "Zona VO" & vbTab & "Cat Cl" & vbTab & "descr cat cl",
                  "c1" & vbTab & "v1" & vbTab & "x" & vbTab & "y" & vbTab & "B2" & vbTab & "Business",
-                 "c2" & vbTab & "v2" & vbTab & "x" & vbTab & "y" & vbTab & "A1" & vbTab & "Agenzie")
+                 "c2" & vbTab & "v2" & vbTab & "x" & vbTab & "y" & vbTab & "A1" & vbTab & "Agenzie",
+                 "c3" & vbTab & "v3" & vbTab & "x" & vbTab & "y")
         Dim finestra As frmReportBase = ApriReport("Database Espletamenti", "ZonaProvVoucher")
-        Assert.Equal(New String() {"A1|Agenzie", "B2|Business"}, Cerca(finestra, 4, "Categoria cliente", "", 0).ToArray())
+        Assert.Equal(New String() {"Valori vuoti|", "A1|Agenzie", "B2|Business"}, Cerca(finestra, 4, "Categoria cliente", "", 0).ToArray())
         finestra.Owner.Close()
     End Sub
 

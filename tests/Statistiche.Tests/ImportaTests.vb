@@ -88,6 +88,9 @@ Public Class ImportaTests
         Importa(True, danneggiato)
         Assert.Contains(messaggi, Function(m) m.StartsWith("Nessun file di configurazione presenti nell'archivio "))
         Assert.Contains("Errore durante la scompattazione dei file da elaborare", messaggi)
+        File.Delete(Path.Combine(Application.StartupPath, "expoacc.exe"))
+        Importa(True, Zip("Agenzia Tre", "Verdi"))
+        Assert.Contains(messaggi, Function(m) m.Contains("Cannot find the specified file"))
     End Sub
 
 End Class

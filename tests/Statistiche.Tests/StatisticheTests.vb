@@ -56,6 +56,12 @@ Public Class StatisticheTests
         Filtra(finestra, 1, "Data pratica", "150126", "")
         FiltraLista(finestra, 2, "Tipo servizio", "BIG")
         Filtra(finestra, 3, "Voucher", "V1", "V1")
+        ' after a list filter a text filter is typed again
+        FiltraLista(finestra, 6, "Tipo servizio", "BIG")
+        Dim selettore As DG_ControlloFiltro = Trova(Of DG_ControlloFiltro)(finestra, "DG_ControlloFiltro6")
+        selettore.DG_Cmb_Filtro.SelectedItem = "Voucher"
+        Assert.True(selettore.DG_TextFiltro1.DG_Text.Visible)
+        Assert.False(Trova(Of ComboBox)(selettore.DG_TextFiltro1, "DG_Combo").Visible)
         Dim testo As String = Visualizza(finestra, "btnGrafico")
         Assert.Contains("esp_zon_prv_dov_graf.rpt", testo)
         Assert.Contains("Formula: ( {Obretor.voucher} >= ""V1"" AND {Obretor.voucher} <= ""V1"") and (  {Obretor.T} >= ""B"") and ( ({Obretor.Data prat}>=date(2026,1,15)))", testo)
