@@ -623,14 +623,13 @@ Public Class frmReportBase
                     _rptDocument.RecordSelectionFormula = "({obretor.id} = {periodo.id}) and (" & RecFormula & ") and (" & _rptDocument.RecordSelectionFormula & ")"
 
                 End If
-            End If
-        End If
-        ' Without the period table the user filter is joined to the formula stored in the file.
-        If RecFormula <> "" AndAlso Not ExistPeriodoTable Then
-            If _rptDocument.RecordSelectionFormula = "" Then
-                _rptDocument.RecordSelectionFormula = RecFormula
             Else
-                _rptDocument.RecordSelectionFormula = "(" & RecFormula & ") and (" & _rptDocument.RecordSelectionFormula & ")"
+                ' Without the period table the user filter is joined to the formula stored in the file.
+                If _rptDocument.RecordSelectionFormula = "" Then
+                    _rptDocument.RecordSelectionFormula = RecFormula
+                Else
+                    _rptDocument.RecordSelectionFormula = "(" & RecFormula & ") and (" & _rptDocument.RecordSelectionFormula & ")"
+                End If
             End If
         End If
         ' The title becomes a Crystal string literal in single quotes, so single quotes in it are
