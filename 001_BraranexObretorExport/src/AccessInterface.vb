@@ -24,7 +24,7 @@ Public Class AccessInterface
 
             getDBData(dbFullPath, name, path)
 
-			Dim tempPath As String = path & Braranex.Obretor.Export.Globals.TEMP_DB_NAME
+			Dim tempPath As String = path & Globals.TEMP_DB_NAME
 
 			'File TMP1.mdb is deleted if existing
 			If System.IO.File.Exists(tempPath) Then

@@ -1,4 +1,3 @@
-Imports Braranex.FileType
 Imports DAO
 Imports System.IO
 
@@ -146,17 +145,17 @@ Public Class ExpoAccess
     Private Sub createDestDBPath(ByVal deleteFile As Boolean)
         Select Case ExportType
             Case Globals.exportType.etyBIG
-                _dbExportPath = BasePath & "BIG1.mdb"
-                _dbName = "BIG1.mdb"
+                _dbExportPath = BasePath & Globals.BIG_DB_NAME
+                _dbName = Globals.BIG_DB_NAME
             Case Globals.exportType.etyESP
-                _dbExportPath = BasePath & "ESP1.mdb"
-                _dbName = "ESP1.mdb"
+                _dbExportPath = BasePath & Globals.ESP_DB_NAME
+                _dbName = Globals.ESP_DB_NAME
             Case Globals.exportType.etyPRA
-                _dbExportPath = BasePath & "PRA1.mdb"
-                _dbName = "PRA1.mdb"
+                _dbExportPath = BasePath & Globals.PRA_DB_NAME
+                _dbName = Globals.PRA_DB_NAME
             Case Globals.exportType.etyTOP
-                _dbExportPath = BasePath & "TOP1.mdb"
-                _dbName = "TOP1.mdb"
+                _dbExportPath = BasePath & Globals.TOP_DB_NAME
+                _dbName = Globals.TOP_DB_NAME
         End Select
         If deleteFile Then
             If System.IO.File.Exists(_dbExportPath) Then
@@ -191,11 +190,11 @@ Public Class ExpoAccess
             ' The ID column is an auto-increment key with a primary index named "Indice".
             ' insertRows never sets it.
             .Fields(0).Attributes = DAO.FieldAttributeEnum.dbAutoIncrField
-            Dim indice3 As Index
-            indice3 = .CreateIndex("Indice")
-            indice3.Fields.Append(indice3.CreateField("ID"))
-            indice3.Primary = True
-            .Indexes.Append(indice3)
+            Dim indicePrimario As Index
+            indicePrimario = .CreateIndex("Indice")
+            indicePrimario.Fields.Append(indicePrimario.CreateField("ID"))
+            indicePrimario.Primary = True
+            .Indexes.Append(indicePrimario)
         End With
 
         _fieldsName = riga.Split(Chr(9))
@@ -271,7 +270,7 @@ Public Class ExpoAccess
     End Function
 
     Public Sub EliminaTabellaSeEsiste(ByVal nomeTabella As String, ByVal database As Database)
-        Dim i As Object
+        Dim i As Integer
         For i = 0 To database.TableDefs.Count - 1
             ' Names are compared ignoring case, and the deletion uses the name as passed.
             If UCase(database.TableDefs(i).Name) = UCase(nomeTabella) Then
@@ -296,9 +295,9 @@ Public Class ExpoAccess
 
     Public Sub insertRows()
 
-        Dim pluginAccess As DAO.Field = Nothing
+        Dim campo As DAO.Field = Nothing
         ' CInt throws an OverflowException for files longer than 2,147,483,647 bytes.
-        Dim dimensioneTotaleNomeFile As Integer = CInt(_streamFileToProcess.BaseStream.Length)
+        Dim dimensioneTotaleFile As Integer = CInt(_streamFileToProcess.BaseStream.Length)
 
         Dim i As Integer
 
@@ -306,29 +305,28 @@ Public Class ExpoAccess
         Dim numRecord As Integer = 0
 
         Dim asValues() As String
-        Dim modificaStringa As String
-        Dim rsPluginI As Recordset = _dbsbase.OpenRecordset("OBRETOR", RecordsetTypeEnum.dbOpenTable)
+        Dim riga As String
+        Dim rsObretor As Recordset = _dbsbase.OpenRecordset("OBRETOR", RecordsetTypeEnum.dbOpenTable)
 
         Do Until _streamFileToProcess.EndOfStream
 
             numRecord += 1
-            modificaStringa = _streamFileToProcess.ReadLine()
+            riga = _streamFileToProcess.ReadLine()
 
             ' This counts characters without line terminators, while the total is the stream's
             ' byte length. The progress value therefore never quite reaches the total.
-            currentDimension = currentDimension + modificaStringa.Length
-            asValues = Nothing
+            currentDimension = currentDimension + riga.Length
 
             'Separiamo tutti gli elementi della riga
-            asValues = modificaStringa.TrimEnd().Split(Chr(9))
+            asValues = riga.TrimEnd().Split(Chr(9))
 
-            rsPluginI.AddNew()
+            rsObretor.AddNew()
             For i = 0 To asValues.Length - 1
                 Try
                     ' Looking up a field throws when the header had no usable name for this
                     ' position or the line has more values than there are names. That value is
                     ' then skipped instead of stopping the row.
-                    pluginAccess = rsPluginI.Fields(_fieldsName(i))
+                    campo = rsObretor.Fields(_fieldsName(i))
                 Catch ex As Exception
                     Continue For
                 End Try
@@ -338,110 +336,110 @@ Public Class ExpoAccess
                 If fieldType = "D" Then
                     If (IsDate(asValues(i))) Then
                         ' A value that is not a date leaves the field unset for this row.
-                        pluginAccess.Value = CDate(asValues(i))
+                        campo.Value = CDate(asValues(i))
                     End If
                 ElseIf fieldType = "A" Then
                     If asValues(i) = "" Then
                         ' An empty text value is stored as a single space.
-                        pluginAccess.Value = " "
-                    ElseIf (pluginAccess.Size < asValues(i).Length) Then
+                        campo.Value = " "
+                    ElseIf (campo.Size < asValues(i).Length) Then
                         ' Text longer than the field's Size is cut to that size.
-                        pluginAccess.Value = asValues(i).Substring(0, pluginAccess.Size)
+                        campo.Value = asValues(i).Substring(0, campo.Size)
                     Else
-                        pluginAccess.Value = asValues(i)
+                        campo.Value = asValues(i)
                     End If
                 ElseIf fieldType = "0" Then
                     If (IsNumeric(asValues(i))) Then
                         ' CInt rounds to the nearest even integer, so "2.5" becomes 2 and
                         ' "3.5" becomes 4. Values outside the Integer range throw.
-                        pluginAccess.Value = CInt(asValues(i))
+                        campo.Value = CInt(asValues(i))
                     Else
-                        pluginAccess.Value = 0
+                        campo.Value = 0
                     End If
                 ElseIf fieldType = "1" Then
                     If (IsNumeric(asValues(i))) Then
                         ' Format rounds and returns a string using the current culture's
                         ' decimal separator. For example, 3.14159 becomes "3.1" here and
                         ' "3.14" with "##0.00".
-                        pluginAccess.Value = Format(CDbl(asValues(i)), "##0.0")
+                        campo.Value = Format(CDbl(asValues(i)), "##0.0")
                     Else
-                        pluginAccess.Value = 0
+                        campo.Value = 0
                     End If
                 ElseIf fieldType = "2" Then
                     If (IsNumeric(asValues(i))) Then
-                        pluginAccess.Value = Format(CDbl(asValues(i)), "##0.00")
+                        campo.Value = Format(CDbl(asValues(i)), "##0.00")
                     Else
-                        pluginAccess.Value = 0
+                        campo.Value = 0
                     End If
                 ElseIf fieldType = "3" Then
                     If (IsNumeric(asValues(i))) Then
-                        pluginAccess.Value = Format(CDbl(asValues(i)), "##0.000")
+                        campo.Value = Format(CDbl(asValues(i)), "##0.000")
                     Else
-                        pluginAccess.Value = 0
+                        campo.Value = 0
                     End If
                 ElseIf fieldType = "4" Then
                     If (IsNumeric(asValues(i))) Then
-                        pluginAccess.Value = Format(CDbl(asValues(i)), "##0.0000")
+                        campo.Value = Format(CDbl(asValues(i)), "##0.0000")
                     Else
-                        pluginAccess.Value = 0
+                        campo.Value = 0
                     End If
                 ElseIf fieldType = "5" Then
 
                     If (IsNumeric(asValues(i))) Then
-                        pluginAccess.Value = Format(CDbl(asValues(i)), "##0.00000")
+                        campo.Value = Format(CDbl(asValues(i)), "##0.00000")
                     Else
-                        pluginAccess.Value = 0
+                        campo.Value = 0
                     End If
                 ElseIf fieldType = "6" Then
 
                     If (IsNumeric(asValues(i))) Then
-                        pluginAccess.Value = Format(CDbl(asValues(i)), "##0.000000")
+                        campo.Value = Format(CDbl(asValues(i)), "##0.000000")
                     Else
-                        pluginAccess.Value = 0
+                        campo.Value = 0
                     End If
                 ElseIf fieldType = "9" Then
                     If (IsNumeric(asValues(i))) Then
                         ' Type "9" keeps the full Double value without rounding.
-                        pluginAccess.Value = CDbl(asValues(i))
+                        campo.Value = CDbl(asValues(i))
                     Else
-                        pluginAccess.Value = 0
+                        campo.Value = 0
                     End If
                 End If
             Next
 
-            rsPluginI.Update()
+            rsObretor.Update()
 
             ' Every 500,000 rows the recordset and database are closed, the export database is
             ' compacted into a temporary copy, and both are reopened, so later
             ' rows keep being added to the same OBRETOR table.
             If (numRecord Mod 500000) = 0 Then
-                rsPluginI.Close()
+                rsObretor.Close()
                 _dbsbase.Close()
-                Dim dbeI As String = _dbExportPath
+                Dim dbOrigine As String = _dbExportPath
                 ' For example, with BasePath "C:\db\" and _dbName "BIG1.mdb" the temporary
                 ' target is "C:\db\tempBIG1.mdb". It is deleted first so the compaction does
                 ' not find an existing target.
-                Dim dbeO As String = _basePath & "temp" & _dbName
-                If File.Exists(dbeO) Then
-                    File.Delete(dbeO)
+                Dim dbTemp As String = _basePath & "temp" & _dbName
+                If File.Exists(dbTemp) Then
+                    File.Delete(dbTemp)
                 End If
-                AccessInterface.CompactDatabase(dbeI, dbeO)
-                _dbsbase = _wrkBase.OpenDatabase(dbeI)
-                rsPluginI = _dbsbase.OpenRecordset("OBRETOR", RecordsetTypeEnum.dbOpenTable)
+                AccessInterface.CompactDatabase(dbOrigine, dbTemp)
+                _dbsbase = _wrkBase.OpenDatabase(dbOrigine)
+                rsObretor = _dbsbase.OpenRecordset("OBRETOR", RecordsetTypeEnum.dbOpenTable)
             End If
             ' Raised once per row, after it has been written.
-            RaiseEvent ProgressStatus(numRecord, dimensioneTotaleNomeFile, currentDimension)
+            RaiseEvent ProgressStatus(numRecord, dimensioneTotaleFile, currentDimension)
         Loop
-        rsPluginI.Close()
+        rsObretor.Close()
         _dbsbase.Close()
     End Sub
 
-    Private Function esportaDati() As Integer
-        Dim _dbEng As DAO.DBEngine = New DBEngine
+    Private Sub esportaDati()
+        Dim dbEng As DAO.DBEngine = New DBEngine
 
         Try
 
-            _wrkBase = _dbEng.CreateWorkspace("AreaLavoroJet", "admin", "", WorkspaceTypeEnum.dbUseJet)
+            _wrkBase = dbEng.CreateWorkspace("AreaLavoroJet", "admin", "", WorkspaceTypeEnum.dbUseJet)
 
             ' For etyI the destination is the path already stored in _dbExportPath.
             If _exportType <> Globals.exportType.etyI Then
@@ -465,7 +463,7 @@ Public Class ExpoAccess
             rigaCampi = _streamFileToProcess.ReadLine()
             DefinizioneCampi(rigaCampi) 'definizione Tipo Campo
             rigaCampi = _streamFileToProcess.ReadLine()
-            Dim sqlFieldAtt As String = creaTabellaGetInto(rigaCampi, True)
+            creaTabellaGetInto(rigaCampi, True)
             insertRows()
 
             ' insertRows has already closed _dbsbase, which allows the file to be compacted
@@ -484,15 +482,15 @@ Public Class ExpoAccess
             End If
         End Try
 
-    End Function
+    End Sub
 
 
-    Private Function esportaDatiDaRete() As Integer
-        Dim _dbEng As DAO.DBEngine = New DBEngine
+    Private Sub esportaDatiDaRete()
+        Dim dbEng As DAO.DBEngine = New DBEngine
 
         Try
 
-            _wrkBase = _dbEng.CreateWorkspace("AreaLavoroJet", "admin", "", WorkspaceTypeEnum.dbUseJet)
+            _wrkBase = dbEng.CreateWorkspace("AreaLavoroJet", "admin", "", WorkspaceTypeEnum.dbUseJet)
 
             ' Every load type except ltyI recreates the database file. ltyI opens the existing
             ' file and appends rows to its OBRETOR table.
@@ -521,7 +519,7 @@ Public Class ExpoAccess
                 rigaCampi = _streamFileToProcess.ReadLine()
                 DefinizioneCampi(rigaCampi) 'definizione Tipo Campo
                 rigaCampi = _streamFileToProcess.ReadLine()
-                Dim sqlFieldAtt As String = creaTabellaGetInto(rigaCampi, False)
+                creaTabellaGetInto(rigaCampi, False)
                 insertRows()
             Else
 
@@ -530,7 +528,7 @@ Public Class ExpoAccess
                 rigaCampi = _streamFileToProcess.ReadLine()
                 DefinizioneCampi(rigaCampi) 'definizione Tipo Campo
                 rigaCampi = _streamFileToProcess.ReadLine()
-                Dim sqlFieldAtt As String = creaTabellaGetInto(rigaCampi, True)
+                creaTabellaGetInto(rigaCampi, True)
                 insertRows()
                 AccessInterface.CompactDatabase(_dbExportPath)
             End If
@@ -547,5 +545,5 @@ Public Class ExpoAccess
             End If
         End Try
 
-    End Function
+    End Sub
 End Class
