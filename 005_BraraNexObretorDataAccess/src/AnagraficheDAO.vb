@@ -1,5 +1,4 @@
 Imports System.Data
-Imports xBase = BraraNex.Obretor.DataAccess
 
 Public Class AnagraficheDAO
     Inherits BaseDAO
@@ -7,12 +6,10 @@ Public Class AnagraficheDAO
 #Region "Anagrafiche"
     Public Shared Function Anagrafica_GetName(ByVal azienda As String, ByVal key As String) As String
         Dim dbConn As DatabaseManager
-        Dim ret As Integer = 0
         Dim ris As Integer = 0
         Dim ragSoc As Object = Nothing
-        dbConn = Nothing
 
-        dbConn = GetConnection("jcoiana", azienda)
+        dbConn = GetConnection(Costanti.TABLE_JCOIANA, azienda)
         dbConn.Open()
 
         ' Doubling single quotes keeps the key inside the SQL string literal, so O'Brien is sent
@@ -28,12 +25,10 @@ Public Class AnagraficheDAO
     End Function
     Public Shared Function Anagrafica_GetDescription(ByVal azienda As String, ByVal key As String) As String
         Dim dbConn As DatabaseManager
-        Dim ret As Integer = 0
         Dim ris As Integer = 0
         Dim dt As DataTable = Nothing
-        dbConn = Nothing
 
-        dbConn = GetConnection("jcoiana", azienda)
+        dbConn = GetConnection(Costanti.TABLE_JCOIANA, azienda)
         dbConn.Open()
 
         ris = dbConn.ExecQueryTable("SELECT ananom, anacit, anaprv FROM jcoiana WHERE anakey ='" & Replace(key, "'", "''") & "'", dt)

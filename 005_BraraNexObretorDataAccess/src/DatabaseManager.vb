@@ -814,7 +814,7 @@ Public Class DatabaseManager
 #Region "Query Dinamiche"
 
     ' classe interna per memorizzare i dati sulla query dinamica
-    Friend Class DyamicQueryField
+    Friend Class DynamicQueryField
         Public Campo As String
         ''' <summary>
         ''' Holds SQL-ready text, already quoted when the field is a string.
@@ -829,7 +829,7 @@ Public Class DatabaseManager
     End Enum
 
     ' variabili per la generazione delle query dinamiche
-    Private _dyamicQueryFieldsList As List(Of DyamicQueryField)
+    Private _dynamicQueryFieldsList As List(Of DynamicQueryField)
 
     ''' <summary>
     ''' Numerico values enter the SQL text as the number they hold, written with a decimal point;
@@ -838,7 +838,7 @@ Public Class DatabaseManager
     ''' Replace.
     ''' </summary>
     Public Sub AddDynamicQueryField(ByVal Campo As String, ByVal Valore As String, ByVal Tipo As FieldType)
-        Dim field As New DyamicQueryField()
+        Dim field As New DynamicQueryField()
 
         field.Campo = Campo
         field.Tipo = Tipo
@@ -851,8 +851,8 @@ Public Class DatabaseManager
 
         ' Created on first use. The list lives across calls until CreaDynamicInsertQuery
         ' consumes it.
-        If _dyamicQueryFieldsList Is Nothing Then _dyamicQueryFieldsList = New List(Of DyamicQueryField)
-        _dyamicQueryFieldsList.Add(field)
+        If _dynamicQueryFieldsList Is Nothing Then _dynamicQueryFieldsList = New List(Of DynamicQueryField)
+        _dynamicQueryFieldsList.Add(field)
     End Sub
 
     ''' <summary>
@@ -865,7 +865,7 @@ Public Class DatabaseManager
         Dim Fields As String = ""
         Dim Values As String = ""
 
-        For Each field As DyamicQueryField In _dyamicQueryFieldsList
+        For Each field As DynamicQueryField In _dynamicQueryFieldsList
             Fields += field.Campo + ","
             Values += field.Valore + ","
         Next
@@ -878,8 +878,8 @@ Public Class DatabaseManager
 
         ' Fields are consumed, so the next query needs new AddDynamicQueryField calls. Calling
         ' with none added finds the list Nothing and throws.
-        _dyamicQueryFieldsList.Clear()
-        _dyamicQueryFieldsList = Nothing
+        _dynamicQueryFieldsList.Clear()
+        _dynamicQueryFieldsList = Nothing
 
         Return ris
     End Function

@@ -13,7 +13,7 @@ Public Class ServiziDAO
 	End Function
 
 	Public Shared Function GetFlagDipRiferiti(ByVal key As String) As String
-		Return searchMultiArray(_flagFlagDipRiferiti, 0, key, 1)
+		Return searchMultiArray(_flagDipRiferiti, 0, key, 1)
 	End Function
 
 	Public Shared Function GetFlagDisponibilità(ByVal key As String) As String
@@ -107,18 +107,15 @@ Public Class ServiziDAO
 	''' </summary>
 	Public Shared Function GetCodStatDescr(ByVal azienda As String, ByVal key As String) As String
 		Dim dbP As DatabaseManager
-		Dim numRec As Integer = 0
 		Dim queryString As String
 		Dim intValue As Integer
 		Dim result As Object = Nothing
-
-		dbP = Nothing
 
 		If key = "" Then
 			Return ""
 		End If
 
-		dbP = GetConnection("javesta", azienda)
+		dbP = GetConnection(Costanti.TABLE_JAVESTA, azienda)
 		dbP.Open()
 		queryString = "SELECT stades FROM javesta WHERE stakco ='" & SqlEscape(key) & "' AND staktr='1'"
 		intValue = dbP.ExecQueryValue(queryString, result)
@@ -135,18 +132,15 @@ Public Class ServiziDAO
 	''' </summary>
 	Public Shared Function GetVoucherDescr(ByVal azienda As String, ByVal tipo As String, ByVal key As String) As String
 		Dim dbP As DatabaseManager
-		Dim numRec As Integer = 0
 		Dim queryString As String
 		Dim intValue As Integer
 		Dim result As Object = Nothing
-
-		dbP = Nothing
 
 		If key = "" Then
 			Return ""
 		End If
 
-		dbP = GetConnection("javerdv", azienda)
+		dbP = GetConnection(Costanti.TABLE_JAVERDV, azienda)
 		dbP.Open()
 		queryString = "SELECT sisdes FROM javerdv WHERE siskco ='" & SqlEscape(key) & "' AND siskcl='01' AND sisktr='" & SqlEscape(tipo) & "'"
 		intValue = dbP.ExecQueryValue(queryString, result)
@@ -159,18 +153,15 @@ Public Class ServiziDAO
 
 	Public Shared Function GetCategoriaDescr(ByVal azienda As String, ByVal key As String) As String
 		Dim dbP As DatabaseManager
-		Dim numRec As Integer = 0
 		Dim queryString As String
 		Dim intValue As Integer
 		Dim result As Object = Nothing
-
-		dbP = Nothing
 
 		If key = "" Then
 			Return ""
 		End If
 
-		dbP = GetConnection("javecso", azienda)
+		dbP = GetConnection(Costanti.TABLE_JAVECSO, azienda)
 		dbP.Open()
 		queryString = "SELECT csodes FROM javecso WHERE csokey ='" & SqlEscape(key) & "'"
 		intValue = dbP.ExecQueryValue(queryString, result)
@@ -183,18 +174,15 @@ Public Class ServiziDAO
 
 	Public Shared Function GetDestinazioneDescr(ByVal azienda As String, ByVal key As String) As String
 		Dim dbP As DatabaseManager
-		Dim numRec As Integer = 0
 		Dim queryString As String
 		Dim intValue As Integer
 		Dim result As Object = Nothing
-
-		dbP = Nothing
 
 		If key = "" Then
 			Return ""
 		End If
 
-		dbP = GetConnection("javecde", azienda)
+		dbP = GetConnection(Costanti.TABLE_JAVECDE, azienda)
 		dbP.Open()
 		queryString = "SELECT cdedes FROM javecde WHERE cdekey ='" & SqlEscape(key) & "'"
 		intValue = dbP.ExecQueryValue(queryString, result)
@@ -207,18 +195,15 @@ Public Class ServiziDAO
 
 	Public Shared Function GetPercorsoDescr(ByVal azienda As String, ByVal key As String) As String
 		Dim dbP As DatabaseManager
-		Dim numRec As Integer = 0
 		Dim queryString As String
 		Dim intValue As Integer
 		Dim result As Object = Nothing
-
-		dbP = Nothing
 
 		If key = "" Then
 			Return ""
 		End If
 
-		dbP = GetConnection("jtoppet", azienda)
+		dbP = GetConnection(Costanti.TABLE_JTOPPET, azienda)
 		dbP.Open()
 		queryString = "SELECT topetdes FROM jtoppet WHERE topetkco ='" & SqlEscape(key) & "' AND topetkli ='01'"
 		intValue = dbP.ExecQueryValue(queryString, result)
@@ -234,13 +219,10 @@ Public Class ServiziDAO
 	''' </summary>
 	Public Shared Function Servizio_Read(ByVal azienda As String, ByVal key As String) As DataTable
 		Dim dbp As DatabaseManager
-		Dim numRec As Integer = 0
 		Dim resultTable As DataTable = Nothing
 		Dim intValue As Int32
 
-		dbp = Nothing
-
-		dbp = GetConnection("jtopset", azienda)
+		dbp = GetConnection(Costanti.TABLE_JTOPSET, azienda)
 		dbp.Open()
 		intValue = dbp.ExecQueryTable("SELECT * FROM jtopset WHERE tosetkey ='" & SqlEscape(key) & "'", resultTable)
 
@@ -255,15 +237,12 @@ Public Class ServiziDAO
 	''' </summary>
 	Public Shared Function Servizio_GetSottoServizi(ByVal azienda As String, ByVal key As String) As DataTable
 		Dim dbp As DatabaseManager
-		Dim numRec As Integer = 0
 		Dim queryString As String
 		Dim intValue As Int32
 		Dim resultTable As DataTable = Nothing
 		Dim currentRow As DataRow
 
-		dbp = Nothing
-
-		dbp = GetConnection("jtopser", azienda)
+		dbp = GetConnection(Costanti.TABLE_JTOPSER, azienda)
 		dbp.Open()
 		queryString = "SELECT toserktp, toserfti, toserdes FROM jtopser WHERE toserkco ='" & SqlEscape(key) & "' ORDER BY toserktp"
 		intValue = dbp.ExecQueryTable(queryString, resultTable)
@@ -285,14 +264,11 @@ Public Class ServiziDAO
 	''' </summary>
 	Public Shared Function SottoServizio_Read(ByVal azienda As String, ByVal keyServizio As String, ByVal keySottoServizio As String) As DataTable
 		Dim dbp As DatabaseManager
-		Dim numRec As Integer = 0
 		Dim queryString As String
 		Dim intValue As Int32
 		Dim resultTable As DataTable = Nothing
 
-		dbp = Nothing
-
-		dbp = GetConnection("jtopser", azienda)
+		dbp = GetConnection(Costanti.TABLE_JTOPSER, azienda)
 		dbp.Open()
 		queryString = "SELECT * FROM jtopser WHERE toserkco ='" & SqlEscape(keyServizio) & "' AND toserktp ='" & SqlEscape(keySottoServizio) & "' "
 		intValue = dbp.ExecQueryTable(queryString, resultTable)
@@ -318,9 +294,7 @@ Public Class ServiziDAO
 		Dim resultTable As DataTable = Nothing
 		Dim currentRow As DataRow
 
-		dbp = Nothing
-
-		dbp = GetConnection("jtopdis", azienda)
+		dbp = GetConnection(Costanti.TABLE_JTOPDIS, azienda)
 		dbp.Open()
 		' The availability code is the service code with the sub-service code appended
 		' directly: "ABC" and "01" give "ABC01". A sub-service that is blank or only spaces is
@@ -414,9 +388,7 @@ Public Class ServiziDAO
 		Dim currentRow As DataRow
 		Dim tipoListino As String
 
-		dbp = Nothing
-
-		dbp = GetConnection("jtopcat", azienda)
+		dbp = GetConnection(Costanti.TABLE_JTOPCAT, azienda)
 		dbp.Open()
 		nomeListino = nomeServizio
 		If Not nomeSottoServizio.Trim = "" Then
@@ -470,9 +442,7 @@ Public Class ServiziDAO
 		Dim resultTable As DataTable = Nothing
 		Dim currentRow As DataRow
 
-		dbp = Nothing
-
-		dbp = GetConnection("jtopcar", azienda)
+		dbp = GetConnection(Costanti.TABLE_JTOPCAR, azienda)
 		dbp.Open()
 		nomeListino = nomeServizio
 		If Not nomeSottoServizio.Trim = "" Then
@@ -534,9 +504,7 @@ Public Class ServiziDAO
 		Dim currentRow As DataRow
 		Dim tipoListino As String
 
-		dbp = Nothing
-
-		nomeTable = "jtoppat"
+		nomeTable = Costanti.TABLE_JTOPPAT
 		dbp = GetConnection(nomeTable, azienda)
 		dbp.Open()
 		nomeListino = nomeServizio
@@ -589,9 +557,7 @@ Public Class ServiziDAO
 		Dim resultTable As DataTable = Nothing
 		Dim currentRow As DataRow
 
-		dbp = Nothing
-
-		nomeTable = "jtoppar"
+		nomeTable = Costanti.TABLE_JTOPPAR
 		dbp = GetConnection(nomeTable, azienda)
 		dbp.Open()
 		nomeListino = nomeServizio
@@ -701,7 +667,7 @@ Public Class ServiziDAO
 	Private Shared _flagGiornoPref(,) As String = {{"L", "Lunedì"}, {"M", "Martedì"}, {"E", "Mercoledì"}, _
 																									 {"G", "Giovedì"}, {"V", "Venerdì"}, {"S", "Sabato"}, {"D", "Domenica"}}
 	Private Shared _flagDisponibilità(,) As String = {{"T", "Intero Periodo"}, {"I", "Inizio Periodo"}, {"F", "Fine Periodo"}, {"N", "Inizio+fine Periodo"}}
-	Private Shared _flagFlagDipRiferiti(,) As String = {{"F", "Date e fattori"}, {"D", "Solo date"}}
+	Private Shared _flagDipRiferiti(,) As String = {{"F", "Date e fattori"}, {"D", "Solo date"}}
 	Private Shared _flagCalcoloImporto(,) As String = {{"G", "Giorni"}, {"N", "Notti"}, {"S", "Sett. Fissa"}, {"D", "Sett. Divisibile"}, _
 																											{"P", "Sett. Periodo"}, {"", "Forfait Iniziale"}, {"F", "Forfait Finale"}, {"A", "Forfait Massimo"}, _
 																											{"M", "Forfait Minimo"}, {"C", "Forfait Cumulato"}}
