@@ -22,9 +22,8 @@ namespace TerminalServer_n
 
 
 			// Perform the test.
-			bool retVal = NativeMethods.VerifyVersionInfo(ref osVersion,
+			return NativeMethods.VerifyVersionInfo(ref osVersion,
 				(uint)NativeEnums.VER_MASK.VER_SUITENAME, dwlConditionMask);
-			return retVal;
 		}
 
 		public static bool GetSessionId(out uint sessionId)

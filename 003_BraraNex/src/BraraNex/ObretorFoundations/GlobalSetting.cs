@@ -23,7 +23,7 @@ namespace BraraNex.ObretorFoundations
             set { mLivelloInfo = value; }
         }
       
-      private int mTipoDBMS = (int)BraraNex.ObretorFoundations.enum_FornitoriDatiReadOnly.GE_FD_MYSQL;
+      private enum_FornitoriDatiReadOnly mTipoDBMS = enum_FornitoriDatiReadOnly.GE_FD_MYSQL;
 
       public GlobalSetting()
         {
@@ -160,11 +160,10 @@ namespace BraraNex.ObretorFoundations
         {
             get
             {
-                switch ((enum_FornitoriDatiReadOnly)mTipoDBMS)
+                switch (mTipoDBMS)
                 {
                     case enum_FornitoriDatiReadOnly.GE_FD_MYSQL:
-                        string conn = "Database=" + mSchema + ";Data Source=" + mIpDBMS + ";User Id=" + mUtente + ";Password=" + mPassword;
-                        return conn;
+                        return "Database=" + mSchema + ";Data Source=" + mIpDBMS + ";User Id=" + mUtente + ";Password=" + mPassword;
 
                     case enum_FornitoriDatiReadOnly.GE_FD_MSSQL:
                         return "";

@@ -74,14 +74,12 @@ namespace BraraNex.ObretorFoundations
             {
                 return DateTime.Now;
             }
-            DateTime d= DateTime.Parse(datetimeFromServer);
-            return d;
+            return DateTime.Parse(datetimeFromServer);
         }
 
         public static void fillUserTracingInfo(ref DBMSBraranex ObretorDBMS, out TracingInfo_s TracingInfo)
         {
             TracingInfo = new TracingInfo_s();
-            TracingInfo.init();
             TracingInfo.SqlPid = (ulong)ObretorDBMS.Connection.ServerThread;
             TracingInfo.SqlHostInfo = ObretorDBMS.Connection.ConnectionString;
             TracingInfo.clientWindowsPid = (ulong)Process.GetCurrentProcess().Id;
@@ -98,7 +96,7 @@ namespace BraraNex.ObretorFoundations
             ObretorDBMS.Command.Parameters.AddWithValue("@ObretorTable", sqlTable ?? "");
             ObretorDBMS.Command.Parameters.AddWithValue("@chiave", chiave ?? "");
             int err = 0;
-            TracingInfo_s misureErroriRuntimeClass;
+            TracingInfo_s tracingInfo;
             try
             {
                 ObretorDBMS.ExecSql(sqlString);
@@ -129,14 +127,14 @@ namespace BraraNex.ObretorFoundations
             }
             ObretorDBMS.Reader.Close();
 
-            fillUserTracingInfo(ref ObretorDBMS, out misureErroriRuntimeClass);
+            fillUserTracingInfo(ref ObretorDBMS, out tracingInfo);
             try
             {
                 sqlString = "SELECT * FROM LockRecord ";
                 sqlString += "WHERE ObretorTable = @ObretorTable";
                 sqlString += " AND chiave_record = @chiave";
-                sqlString += " AND ClientUserPc = '" + misureErroriRuntimeClass.LocalComputerName + "'";
-                sqlString += " AND ClientPid = " + misureErroriRuntimeClass.clientWindowsPid.ToString();
+                sqlString += " AND ClientUserPc = '" + tracingInfo.LocalComputerName + "'";
+                sqlString += " AND ClientPid = " + tracingInfo.clientWindowsPid.ToString();
                 ObretorDBMS.Command.Parameters.Clear();
                 ObretorDBMS.Command.Parameters.AddWithValue("@ObretorTable", sqlTable ?? "");
                 ObretorDBMS.Command.Parameters.AddWithValue("@chiave", chiave ?? "");
@@ -160,11 +158,11 @@ namespace BraraNex.ObretorFoundations
 
         public int LockRecord(int numLogico, string chiave, string sqlTable)
         {
-            TracingInfo_s misureErroriRuntimeClass;
+            TracingInfo_s tracingInfo;
             DBMSBraranex ObretorDBMS = new DBMSBraranex();
             ObretorDBMS.ConnectionString = m_connectionString;
             ObretorDBMS.Connection.Open();
-            fillUserTracingInfo(ref ObretorDBMS, out misureErroriRuntimeClass);
+            fillUserTracingInfo(ref ObretorDBMS, out tracingInfo);
             ObretorDBMS.Command.Parameters.Clear();
             string sqlString = "INSERT INTO LockRecord ";
             sqlString += " (ObretorTable, chiave_record, LockDateTime, numLogico, ClientUserPc, ClientPid, ";
@@ -177,18 +175,18 @@ namespace BraraNex.ObretorFoundations
             sqlString += "@chiave, ";
             sqlString += " NOW(), ";
             sqlString += numLogico.ToString() + ", ";
-            sqlString += "'" + misureErroriRuntimeClass.LocalComputerName + "', ";
-            sqlString += misureErroriRuntimeClass.clientWindowsPid.ToString() + ", ";
+            sqlString += "'" + tracingInfo.LocalComputerName + "', ";
+            sqlString += tracingInfo.clientWindowsPid.ToString() + ", ";
             if (m_ApplicationUserName != "")
             {
                 sqlString += "@ClientApplicationUser, ";
                 ObretorDBMS.Command.Parameters.AddWithValue("@ClientApplicationUser", m_ApplicationUserName ?? "");
             }
             sqlString += "@ServerInfo, ";
-            sqlString += misureErroriRuntimeClass.SqlPid + ")";
+            sqlString += tracingInfo.SqlPid + ")";
             ObretorDBMS.Command.Parameters.AddWithValue("@ObretorTable", sqlTable ?? "");
             ObretorDBMS.Command.Parameters.AddWithValue("@chiave", chiave ?? "");
-            ObretorDBMS.Command.Parameters.AddWithValue("@ServerInfo", misureErroriRuntimeClass.SqlHostInfo ?? "");
+            ObretorDBMS.Command.Parameters.AddWithValue("@ServerInfo", tracingInfo.SqlHostInfo ?? "");
             int err = 0;
             try
             {
@@ -216,17 +214,17 @@ namespace BraraNex.ObretorFoundations
         public int UnLockRecord(int numLogico, String sqlTable)
         {
             string sqlString;
-            TracingInfo_s misureErroriRuntimeClass;
+            TracingInfo_s tracingInfo;
             int err = 0;
             DBMSBraranex ObretorDBMS = new DBMSBraranex();
             ObretorDBMS.ConnectionString = m_connectionString;
             ObretorDBMS.Connection.Open();
-            fillUserTracingInfo(ref ObretorDBMS, out misureErroriRuntimeClass);
+            fillUserTracingInfo(ref ObretorDBMS, out tracingInfo);
             ObretorDBMS.Command.Parameters.Clear();
             sqlString = "DELETE FROM LockRecord ";
             sqlString += "WHERE ObretorTable = @ObretorTable";
-            sqlString += " AND ClientUserPc = '" + misureErroriRuntimeClass.LocalComputerName + "'";
-            sqlString += " AND ClientPid = " + misureErroriRuntimeClass.clientWindowsPid.ToString();
+            sqlString += " AND ClientUserPc = '" + tracingInfo.LocalComputerName + "'";
+            sqlString += " AND ClientPid = " + tracingInfo.clientWindowsPid.ToString();
             sqlString += " AND numLogico = " + numLogico.ToString();
             ObretorDBMS.Command.Parameters.AddWithValue("@ObretorTable", sqlTable ?? "");
             if (m_ApplicationUserName != "")
@@ -254,18 +252,18 @@ namespace BraraNex.ObretorFoundations
         public int UnLockRecordsByPid(int pid)
         {
             string sqlString;
-            TracingInfo_s misureErroriRuntimeClass;
+            TracingInfo_s tracingInfo;
             int err = 0;
             DBMSBraranex ObretorDBMS = new DBMSBraranex();
             ObretorDBMS.ConnectionString = m_connectionString;
             ObretorDBMS.Connection.Open();
-            fillUserTracingInfo(ref ObretorDBMS, out misureErroriRuntimeClass);
+            fillUserTracingInfo(ref ObretorDBMS, out tracingInfo);
             sqlString = "DELETE FROM LockRecord ";
-            sqlString += "WHERE ClientUserPc = '" + misureErroriRuntimeClass.LocalComputerName + "'";
+            sqlString += "WHERE ClientUserPc = '" + tracingInfo.LocalComputerName + "'";
             sqlString += " AND ClientPid = ";
             if (pid == -1)
             {
-                sqlString += misureErroriRuntimeClass.clientWindowsPid.ToString();
+                sqlString += tracingInfo.clientWindowsPid.ToString();
             }
             else
             {
@@ -291,15 +289,13 @@ namespace BraraNex.ObretorFoundations
         {
             string result = "";
             int lenChar = 0;
-            char ch1;
             foreach(char ch in strIn)
             {
-                ch1 = ch;
-                if (ch1 == '\\')
+                if (ch == '\\')
                 {
                     result += "\\\\"; lenChar = 2;
                 }
-                else if (ch1 == '\'')
+                else if (ch == '\'')
                 {
                     result += "\\'"; lenChar = 2;
                 }

@@ -14,7 +14,6 @@ namespace BraraNex.ObretorFoundations.SqlFundaments
 		private string m_condition = "";
 
 		private string m_jointag = "";
-		private string m_linktag = "";
 
 		private int m_tipo;
 		private DtJoin m_link;

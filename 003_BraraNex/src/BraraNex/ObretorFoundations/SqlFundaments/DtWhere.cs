@@ -23,14 +23,14 @@ namespace BraraNex.ObretorFoundations.SqlFundaments
             {
                 if (m_condition.Trim().ToUpper() != "IN")
                 {
-                    if (((string)v).ToString() != "")
+                    if ((string)v != "")
                         return "'" + v.ToString().Replace("\\", "\\\\").Replace("'", "\\'") + "'";
                     else
                         return "''";
                 }
                 else
                 {
-                    if (((string)v).ToString() != "")
+                    if ((string)v != "")
                         return "(" + v.ToString() + ")";
                     else
                         return "()";
