@@ -167,13 +167,12 @@ Public Class AccessManager
         Dim dbm As DatabaseManager = Nothing
         Dim connString As String
         Dim dt As DataTable = Nothing
-        Dim res As Integer
 
         Try
             connString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & filePath & ";Persist Security Info=False"
             dbm = New DatabaseManager(connString, "System.Data.OleDb")
             dbm.Open()
-            res = dbm.ExecQueryTable(query, dt)
+            dbm.ExecQueryTable(query, dt)
             Return dt
         Finally
             If Not dbm Is Nothing Then

@@ -190,7 +190,7 @@ Public Class DG_ControlloFiltro
     End Sub
 
     Private Sub DG_TextFiltro1_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles DG_TextFiltro1.Leave, DG_TextFiltro2.Leave
-        ' se il controllo è una data, la controllo: the field left, under a date filter's mask
+        ' se il controllo è una data, la controllo
         If sender.DG_Text.Mask = "00/00/00" AndAlso Not IsDate(sender.DG_Text.Text) Then
 
         Else

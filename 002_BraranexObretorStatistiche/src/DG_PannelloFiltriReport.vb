@@ -105,8 +105,8 @@ Public Class DG_PannelloFiltriReport
         If flagEmptyFields Then
             ReDim objStrutturaFiltro.ArrayValoriVisualizzatiCombo(0)
             ReDim objStrutturaFiltro.ArrayValoriFiltriCombo(0)
-            objStrutturaFiltro.ArrayValoriVisualizzatiCombo(objStrutturaFiltro.ArrayValoriVisualizzatiCombo.Length - 1) = "Valori vuoti"
-            objStrutturaFiltro.ArrayValoriFiltriCombo(objStrutturaFiltro.ArrayValoriFiltriCombo.Length - 1) = "Valori vuoti"
+            objStrutturaFiltro.ArrayValoriVisualizzatiCombo(objStrutturaFiltro.ArrayValoriVisualizzatiCombo.Length - 1) = Globals.FILTRO_VALUE_EMPTY
+            objStrutturaFiltro.ArrayValoriFiltriCombo(objStrutturaFiltro.ArrayValoriFiltriCombo.Length - 1) = Globals.FILTRO_VALUE_EMPTY
         End If
 
         If Not tableDati Is Nothing AndAlso tableDati.Rows.Count > 0 Then
@@ -169,8 +169,8 @@ Public Class DG_PannelloFiltriReport
         If flagEmptyFields Then
             ReDim objStrutturaFiltro.ArrayValoriVisualizzatiCombo(0)
             ReDim objStrutturaFiltro.ArrayValoriFiltriCombo(0)
-            objStrutturaFiltro.ArrayValoriVisualizzatiCombo(objStrutturaFiltro.ArrayValoriVisualizzatiCombo.Length - 1) = "Valori vuoti"
-            objStrutturaFiltro.ArrayValoriFiltriCombo(objStrutturaFiltro.ArrayValoriFiltriCombo.Length - 1) = "Valori vuoti"
+            objStrutturaFiltro.ArrayValoriVisualizzatiCombo(objStrutturaFiltro.ArrayValoriVisualizzatiCombo.Length - 1) = Globals.FILTRO_VALUE_EMPTY
+            objStrutturaFiltro.ArrayValoriFiltriCombo(objStrutturaFiltro.ArrayValoriFiltriCombo.Length - 1) = Globals.FILTRO_VALUE_EMPTY
         End If
 
         If Not values Is Nothing AndAlso values.Length > 0 Then

@@ -96,7 +96,6 @@ Public Class FormFreezer
         Me.disposedValue = True
     End Sub
 
-#Region " IDisposable Support "
     ''' <summary>
     ''' Dispose.
     ''' </summary>
@@ -105,7 +104,6 @@ Public Class FormFreezer
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub
-#End Region
 
 #End Region
 

@@ -1,5 +1,4 @@
 Imports BraraNex.Obretor.Common.DG_FunzioniComuni
-Imports Braranex.Obretor.Common.ExtendedControlsForm
 Imports CrystalDecisions.CrystalReports.Engine
 
 ''' <summary>
@@ -11,7 +10,7 @@ Public Class frmReportEspletamenti
     Protected Overrides Sub creaPannelloFiltri()
         ' The path is set before the filters are built, and it names the same file that
         ' DG_ApriListaRicerca opens through TipoMdb "ESP1.MDB".
-        DatabasePath = Application.StartupPath & "\ESP1.mdb"
+        DatabasePath = Application.StartupPath & "\" & Globals.DB_ESP_NAME
         With DG_PannelloFiltri
             ' Date filters use the input mask "00/00/00", so both bounds are entered as two-digit
             ' day, month and year.

@@ -5,17 +5,17 @@
 Public Class GrigliaReport
     Inherits DataGridView
 'Proprieta Pubbliche
-    Private _tipo As String
+    Private _tipoMdb As String
     Private _sql As String
    ''' <summary>
    ''' File name of the Access database, resolved against Application.StartupPath in LeggiDati.
    ''' </summary>
    Public Property TipoMdb As String
         Get
-            Return _tipo
+            Return _tipoMdb
         End Get
         Set(ByVal Value As String)
-            _tipo = Value
+            _tipoMdb = Value
         End Set
 
     End Property
@@ -52,7 +52,7 @@ Public Class GrigliaReport
         ' Only the key column reacts. RowIndex -1 is the header row.
         If e.ColumnIndex = 0 AndAlso e.RowIndex >= 0 Then
             'L'utente seleziona la chiave primaria
-            If Me(0, e.RowIndex).Value.ToString = "Valori vuoti" Then
+            If Me(0, e.RowIndex).Value.ToString = Globals.FILTRO_VALUE_EMPTY Then
                 DG_VariabiliComuni.ValoreDelCampoDiRicerca = " "
             Else
                 DG_VariabiliComuni.ValoreDelCampoDiRicerca = Me(0, e.RowIndex).Value.ToString
@@ -152,7 +152,7 @@ Public Class GrigliaReport
             For Colonna = 0 To _mydt.Columns.Count - 1
                 If Colonna = 0 Then 'è la chiave primaria dove inserisco il codice esadecimale.
                     If Trim(_mydt.Rows(Riga)(Colonna).ToString) = "" Then
-                        Me(Colonna, Riga).Value = "Valori vuoti"
+                        Me(Colonna, Riga).Value = Globals.FILTRO_VALUE_EMPTY
                     Else
                         Me(Colonna, Riga).Value = _mydt.Rows(Riga)(Colonna).ToString
                     End If
@@ -171,7 +171,7 @@ Public Class GrigliaReport
     ''' </summary>
     Public Function LeggiDati(ByRef _mydt As DataTable) As Int32
         Dim db As BraraNex.Obretor.DataAccess.DatabaseManager = New BraraNex.Obretor.DataAccess.DatabaseManager("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" _
-                                                                                       & Application.StartupPath & "\" & _tipo & ";Persist Security Info=False",
+                                                                                       & Application.StartupPath & "\" & _tipoMdb & ";Persist Security Info=False",
                                                                                     BraraNex.Obretor.DataAccess.DBProviderEnum.Oledb)
         db.Open()
 

@@ -30,11 +30,11 @@ Public Class frmImporta
                 ' "D:\Prog" gives "D"; a path with no colon, such as a UNC path, returns the whole
                 ' string and falls back to "c".
                 Dim path() As String = Split(Application.StartupPath, ":")
-                Dim Driver As String = path(0)
-                If Len(Driver) > 1 Then
-                    Driver = "c"
+                Dim Drive As String = path(0)
+                If Len(Drive) > 1 Then
+                    Drive = "c"
                 End If
-                _zipOutTemp = Driver & ":\obretor\temp\zipoutTemp"
+                _zipOutTemp = Drive & ":\obretor\temp\zipoutTemp"
 
                 'We must unzip the selected files
                 For i = 0 To Me._filesToProcess.Count - 1

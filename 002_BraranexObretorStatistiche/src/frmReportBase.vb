@@ -156,12 +156,12 @@ Public Class frmReportBase
             ' the to value when from is empty, with "<>" stripped.
             If InStr(fromValue, "<>") > 0 Or InStr(toValue, "<>") > 0 Then valueNotEqual = True
             If Not valueNotEqual Then
-                If fromValue.ToUpper = "Valori vuoti".ToUpper Then
+                If fromValue.ToUpper = Globals.FILTRO_VALUE_EMPTY.ToUpper Then
                     filtro = " {" & nomeTabella & "." & nomeCampo & "} >= ''"
                 Else
                     If fromValue <> NvlText Then filtro = " {" & nomeTabella & "." & nomeCampo & "} >= " & """" & fromValue.Replace("""", """""") & """"
                 End If
-                If toValue.ToUpper = "Valori vuoti".ToUpper Then
+                If toValue.ToUpper = Globals.FILTRO_VALUE_EMPTY.ToUpper Then
                     filtro = filtro & " AND {" & nomeTabella & "." & nomeCampo & "} <= ''"
                 Else
                     If toValue <> NvlText Then filtro = filtro & " AND {" & nomeTabella & "." & nomeCampo & "} <= " & """" & toValue.Replace("""", """""") & """"
@@ -187,7 +187,7 @@ Public Class frmReportBase
     ''' </summary>
     Public Function ComparaFiltri(ByVal nomeTabella As String, ByVal nomeCampo As String) As Boolean
         'Ricerca se un data table esiste con un nome di colonna
-        Dim x, m As Integer
+        Dim x As Integer
         Dim IndicePosizione = -1
         ReDim Preserve FiltriNomeTabella(NumeroFiltro)
         ReDim Preserve FiltriNomeCampo(NumeroFiltro)
@@ -223,7 +223,7 @@ Public Class frmReportBase
         Dim filtro As String = ""
         Dim NvlText As String = ""
         value = value.Trim
-        If value <> NvlText AndAlso value.ToUpper <> "Valori vuoti".ToUpper Then
+        If value <> NvlText AndAlso value.ToUpper <> Globals.FILTRO_VALUE_EMPTY.ToUpper Then
             filtro = " {" & nomeTabella & "." & nomeCampo & "} = " & """" & value.Replace("""", """""") & """"
         End If
         getFiltroSingoloText = filtro
@@ -317,11 +317,11 @@ Public Class frmReportBase
         Dim dc As DataColumn
 
         dc = New DataColumn()
-        dc.DataType = System.Type.GetType("System.String")
+        dc.DataType = GetType(String)
         dc.ColumnName = "nome"
         dt.Columns.Add(dc)
         dc = New DataColumn()
-        dc.DataType = System.Type.GetType("System.String")
+        dc.DataType = GetType(String)
         dc.ColumnName = "filtro"
         dt.Columns.Add(dc)
 
@@ -519,7 +519,7 @@ Public Class frmReportBase
         Dim sottoreportNdx As Integer
         Dim sottoreportIndex As Integer
         Dim objSection As CrystalDecisions.CrystalReports.Engine.Section
-        Dim FiltroPomozio As String
+        Dim FiltroCodStat As String
         Dim ExistPeriodoTable As Boolean = False
         Dim FiltroAggiuntivo As Integer = 0
         ' 1 means taxes excluded, as the log below records.
@@ -640,16 +640,16 @@ Public Class frmReportBase
         Try
             ' SelectedItem is Nothing when no code is chosen; the exception is swallowed and
             ' TipoStat stays "", so tipostat keeps the text stored in the report.
-            FiltroPomozio = DG_PannelloFiltri.CmbCodStat.SelectedItem.ToString
-            If FiltroPomozio = "Rag1" Then
+            FiltroCodStat = DG_PannelloFiltri.CmbCodStat.SelectedItem.ToString
+            If FiltroCodStat = "Rag1" Then
                 TipoStat = "1"
-            ElseIf FiltroPomozio = "Rag2" Then
+            ElseIf FiltroCodStat = "Rag2" Then
                 TipoStat = "2"
-            ElseIf FiltroPomozio = "Rag3" Then
+            ElseIf FiltroCodStat = "Rag3" Then
                 TipoStat = "3"
-            ElseIf FiltroPomozio = "Rag4" Then
+            ElseIf FiltroCodStat = "Rag4" Then
                 TipoStat = "4"
-            ElseIf FiltroPomozio = "Stat" Then
+            ElseIf FiltroCodStat = "Stat" Then
                 TipoStat = "Stat"
             End If
         Catch ex As Exception

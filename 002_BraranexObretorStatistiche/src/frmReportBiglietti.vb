@@ -54,7 +54,7 @@ Public Class frmReportBiglietti
     Protected Overrides Sub creaPannelloFiltri()
         ' BIG1.mdb sits next to the executable. setReportFiles sets the same path again because
         ' its Tratte check reads DatabasePath.
-        DatabasePath = System.Windows.Forms.Application.StartupPath & "\BIG1.mdb"
+        DatabasePath = System.Windows.Forms.Application.StartupPath & "\" & Globals.DB_BIG_NAME
         With DG_PannelloFiltri
             .AddFiltroCombo(CmbCompagnia, DG_ControlloFiltro.ValTipoFiltro.Lista, "", "Obretor", "", , , False, "DG_ControlloFiltro1")
             .AddFiltroCombo(CmbGruppi, DG_ControlloFiltro.ValTipoFiltro.Lista, "", "Obretor", "", , , False)
@@ -167,11 +167,11 @@ Public Class frmReportBiglietti
     End Function
 
     Protected Overrides Sub setReportFiles()
-        DatabasePath = System.Windows.Forms.Application.StartupPath & "\BIG1.mdb"
+        DatabasePath = System.Windows.Forms.Application.StartupPath & "\" & Globals.DB_BIG_NAME
         ' Only _reportIndex 1001 through 1005 relabel the two buttons. For the period layouts, the
         ' "Ext" file goes to dettaglio, which is the button shown as "Uso Esterno".
-        Select Case _reportIndex - 1001
-            Case 0, 1, 2, 3, 4
+        Select Case _reportIndex
+            Case Globals.EnumReportBiglietti.erbPeriodoVendutoMese To Globals.EnumReportBiglietti.erbPeriodoVendutoCliente
 
                 DG_PannelloFiltri.btnGrafico.Text = "Uso Interno"
                 DG_PannelloFiltri.btnDettaglio.Text = "Uso Esterno"

@@ -260,7 +260,7 @@ Public Class frmReportPratiche
 
         ' The database file is looked for in the folder that holds the executable, not in the
         ' current working directory.
-        DatabasePath = Application.StartupPath & "\PRA1.mdb"
+        DatabasePath = Application.StartupPath & "\" & Globals.DB_PRA_NAME
         With DG_PannelloFiltri
             ' The three date filters use a mask with a two-digit year. getFiltro maps them to the
             ' Data, Inizio and Fine columns.
@@ -377,7 +377,7 @@ Public Class frmReportPratiche
             ' external one, so the buttons are relabelled to match. Report 155 loads
             ' pra_periodo_promotori_interno.rpt through the chart slot, and 160 loads
             ' pra_dest_procap_int.rpt there.
-            Case 155, 160
+            Case Globals.EnumReportPratiche.erpPeriodoPromotori, Globals.EnumReportPratiche.erpElencoPraDestProcap
                 With DG_PannelloFiltri
                     .btnGrafico.Text = "Uso Interno"
                     .btnDettaglio.Text = "Uso Esterno"
@@ -390,11 +390,11 @@ Public Class frmReportPratiche
         Select Case _reportIndex
             ' Report 162 has only a detail file, the external layout of the zone and province
             ' summary.
-            Case 162
+            Case Globals.EnumReportPratiche.erpZonaProvClienteExt
                 _reportFileDettaglio = "pra_zon_prv_cli_riep_ext.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
 
-            Case 100
+            Case Globals.EnumReportPratiche.erpZonaProvCliente
                 _reportFileDettaglio = "pra_zon_prv_cli.rpt"
                 _reportFileRiepilogo = "pra_zon_prv_cli_riep.rpt"
                 _reportFileGrafico = "pra_gra_zona.rpt"
@@ -403,83 +403,83 @@ Public Class frmReportPratiche
                     .ReportRiepilogo = True
                     .ReportGrafico = True
                 End With
-            Case 101
+            Case Globals.EnumReportPratiche.erpZonaProvClientePromotori
                 _reportFileDettaglio = "pra_zon_prv_cli_promotori.rpt"
                 _reportFileRiepilogo = "pra_zon_prv_cli_promotori_riep.rpt"
                 With DG_PannelloFiltri
                     .ReportDettaglio = True
                     .ReportRiepilogo = True
                 End With
-            Case 103
+            Case Globals.EnumReportPratiche.erpGraficoDestinazioni
                 _reportFileGrafico = "pra_periodo_destinazione.rpt"
                 DG_PannelloFiltri.ReportGrafico = True
-            Case 104
+            Case Globals.EnumReportPratiche.erpGraficoCodStatistici
                 DG_PannelloFiltri.CmbCodStat.Visible = True
                 ' Report 104 shows the code selector preset to index 4. Reports 157, 158 and 159
                 ' preset it to index 0.
                 DG_PannelloFiltri.CmbCodStat.SelectedIndex = 4
                 _reportFileGrafico = "pra_periodo_stat_riep.rpt"
                 DG_PannelloFiltri.ReportGrafico = True
-            Case 161
+            Case Globals.EnumReportPratiche.erpGraficoCodStatistici2
                 _reportFileGrafico = "pra_periodo_stat_riep2.rpt"
                 DG_PannelloFiltri.ReportGrafico = True
-            Case 105
+            Case Globals.EnumReportPratiche.erpProgrammaZonaProvCliente
                 _reportFileDettaglio = "pra_prg_zon_prv_cli.rpt"
                 _reportFileRiepilogo = "pra_prg_zon_prv_cli_riep.rpt"
                 With DG_PannelloFiltri
                     .ReportDettaglio = True
                     .ReportRiepilogo = True
                 End With
-            Case 106
+            Case Globals.EnumReportPratiche.erpGraficoCliente
                 _reportFileGrafico = "pra_periodo_clienti.rpt"
                 DG_PannelloFiltri.ReportGrafico = True
-            Case 107
+            Case Globals.EnumReportPratiche.erpElencoPratiche
                 _reportFileDettaglio = "pra_pratiche.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case 108
+            Case Globals.EnumReportPratiche.erpElencoPraticheTipologiaCliente
                 _reportFileDettaglio = "pra_cat_grp_clienti.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case 109
+            Case Globals.EnumReportPratiche.erpElencoPraticheDestinazione
                 _reportFileDettaglio = "pra_destinazione.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case 150
+            Case Globals.EnumReportPratiche.erpPeriodo
                 _reportFileDettaglio = "pra_periodo_periodi.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case 152
+            Case Globals.EnumReportPratiche.erpGestPraticheUtenti
                 _reportFileGrafico = "pra_periodo_utenti.rpt"
                 DG_PannelloFiltri.ReportGrafico = True
-            Case 153
+            Case Globals.EnumReportPratiche.erpGestPraticheFiliali
                 _reportFileRiepilogo = "pra_periodo_filiali_riep.rpt"
                 DG_PannelloFiltri.ReportRiepilogo = True
-            Case 154
+            Case Globals.EnumReportPratiche.erpPeriodoNonProvv
                 _reportFileDettaglio = "pra_period_np.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case 155
+            Case Globals.EnumReportPratiche.erpPeriodoPromotori
                 _reportFileGrafico = "pra_periodo_promotori_interno.rpt"
                 _reportFileDettaglio = "pra_periodo_promotori.rpt"
                 With DG_PannelloFiltri
                     .ReportDettaglio = True
                     .ReportGrafico = True
                 End With
-            Case 156
+            Case Globals.EnumReportPratiche.erpProfitLoss
                 _reportFileDettaglio = "pra_profit_loss.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case 157
+            Case Globals.EnumReportPratiche.erpPraStatServizio
                 DG_PannelloFiltri.CmbCodStat.Visible = True
                 DG_PannelloFiltri.CmbCodStat.SelectedIndex = 0
                 _reportFileDettaglio = "pra_stat_esp_servizio.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case 158
+            Case Globals.EnumReportPratiche.erpPraStatCliente
                 DG_PannelloFiltri.CmbCodStat.Visible = True
                 DG_PannelloFiltri.CmbCodStat.SelectedIndex = 0
                 _reportFileDettaglio = "pra_stat_esp_cliente.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case 159
+            Case Globals.EnumReportPratiche.erpPraStatOperatore
                 DG_PannelloFiltri.CmbCodStat.Visible = True
                 DG_PannelloFiltri.CmbCodStat.SelectedIndex = 0
                 _reportFileDettaglio = "pra_stat_esp_operatore.rpt"
                 DG_PannelloFiltri.ReportDettaglio = True
-            Case 160
+            Case Globals.EnumReportPratiche.erpElencoPraDestProcap
                 _reportFileDettaglio = "pra_dest_procap_ext.rpt"
                 _reportFileGrafico = "pra_dest_procap_int.rpt"
 

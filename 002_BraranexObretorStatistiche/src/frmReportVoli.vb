@@ -6,7 +6,7 @@ Public Class frmReportVoli
     Protected Overrides Sub creaPannelloFiltri()
 
         ' The database file has to sit in the application's startup folder.
-        DatabasePath = Application.StartupPath & "\" & "TOP1.mdb"
+        DatabasePath = Application.StartupPath & "\" & Globals.DB_TOP_NAME
 
         Dim strNomeFiltri() As String
 
