@@ -7,7 +7,6 @@ Public Class Form1
         Dim frmStat As frmStatistiche
         Dim databaseName, Param As String
         Dim userName As String = ""
-        databaseName = ""
         ' Arguments are split on single spaces, so doubled spaces produce empty entries and change
         ' the count; counts other than one to three fall through to the default window.
         Param = Command()
